@@ -291,7 +291,7 @@ Err_:
 						greaterthanmeanno = CShort(greaterthanmeanno + 1)
 						
 						CntRows = CShort(CntRows - 1)
-						If CntRows <= 0 Then Exit For
+						If CntRows < 0 Then Exit For
 					Else
 						Exit For
 					End If
@@ -311,7 +311,7 @@ Err_:
 						greaterthanmeanno = CShort(greaterthanmeanno + 1)
 						
 						CntRows = CShort(CntRows - 1)
-						If CntRows <= 0 Then Exit For
+						If CntRows < 0 Then Exit For
 					Else
 						Exit For
 					End If
@@ -700,6 +700,10 @@ Err_:
 	
 	Private Sub Class_Terminate_Renamed()
 		Dispose()
+	End Sub
+	Protected Overrides Sub Finalize()
+		Class_Terminate_Renamed()
+		MyBase.Finalize()
 	End Sub
 
     

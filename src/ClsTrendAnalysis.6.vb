@@ -120,6 +120,7 @@ Partial Friend Class ClsTrendAnalysis
                         Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                         i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                         i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
+                        i_lclInd = i_lclInd + 1
                         i_lclZoneRangeCPlus = 0
                     End If
                     ' A minus run needs 10 points, against 7 for plus.
@@ -129,6 +130,7 @@ Partial Friend Class ClsTrendAnalysis
                         Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                         i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                         i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
+                        i_lclInd = i_lclInd + 1
                         i_lclZoneRangeCMinus = 0
                     End If
                 End If
@@ -150,6 +152,7 @@ Partial Friend Class ClsTrendAnalysis
                             Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                             i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                             i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
+                            i_lclInd = i_lclInd + 1
                             i_lclZoneRangeBPlus = 0
                         End If
                     Else
@@ -168,6 +171,7 @@ Partial Friend Class ClsTrendAnalysis
                             Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                             i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                             i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
+                            i_lclInd = i_lclInd + 1
                             i_lclZoneRangeBMinus = 0
                         End If
                     Else
@@ -190,6 +194,7 @@ Partial Friend Class ClsTrendAnalysis
                             Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                             i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                             i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
+                            i_lclInd = i_lclInd + 1
                             i_lclZoneRangeAPlus = 0
                         End If
                     Else
@@ -208,6 +213,7 @@ Partial Friend Class ClsTrendAnalysis
                             Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                             i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                             i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
+                            i_lclInd = i_lclInd + 1
                             i_lclZoneRangeAMinus = 0
                         End If
                     Else

@@ -81,6 +81,47 @@ Public MustInherit Class DbTest
         Return Found(t.TrendAnalysis())
     End Function
 
+    ''' <summary>Stores and analyses samples 1, 2, ... in turn, giving what each found, split by "|".</summary>
+    Friend Shared Function Run(means As Double(), Optional ranges As Double() = Nothing,
+                               Optional setUp As Action(Of ClsTrendAnalysis) = Nothing) As String
+        Dim found As New List(Of String)
+        For i = 0 To means.Length - 1
+            found.Add(Analyse(i + 1, means(i), If(ranges Is Nothing, 1, ranges(i)), setUp))
+        Next
+        Return String.Join("|", found)
+    End Function
+
+    ''' <summary>Clears the tables and starts again with the company row and these settings.</summary>
+    Protected Sub Restart(ParamArray pairs() As Object)
+        Dispose()
+        Exec("insert into company (GlobalTrendSetting) values ('N')")
+        Settings(Station, pairs)
+    End Sub
+
+    ''' <summary>The eight run counts of the job's TrendForXBar row.</summary>
+    Protected Shared Function Counts() As String
+        Dim t = Query("select UpMeanRuns, DownMeanRuns, UpRangeRuns, DownRangeRuns, GreaterThanMeanRuns, LessThanMeansRuns, GreaterThanRangeRuns, LessThanRangeRuns from TrendForXBar")
+        Return If(t.Rows.Count = 0, "", String.Join(",", t.Rows(0).ItemArray))
+    End Function
+
+    ''' <summary>Runs the action and closes each message box it shows, giving their texts.</summary>
+    Protected Shared Function Boxes(action As Action, Optional measure As Form = Nothing) As List(Of String)
+        Dim texts As New List(Of String)
+        Using timer As New Timer With {.Interval = 50}
+            AddHandler timer.Tick,
+                Sub()
+                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot measure).ToList()
+                        texts.Add(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                        f.Close()
+                    Next
+                End Sub
+            timer.Start()
+            action()
+            timer.Stop()
+        End Using
+        Return texts
+    End Function
+
     Protected Shared Function Found(arr As Integer(,)) As String
         Dim s As New List(Of String)
         For i = 0 To arr.GetUpperBound(1)
