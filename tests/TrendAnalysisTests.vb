@@ -114,6 +114,7 @@ Public Class TrendAnalysisTests
         Restart()
         Exec("delete from XBarSettings")
         Exec("update company set GlobalTrendSetting = 'Y'")
+        ' Its runs of two are reached on sample 2: the first sample of a job raises no run trend.
         Settings("SERVER", "TrendsUpMean", "Y", "TrendsRuns", 1)
         Assert.Equal("|1/4", Run(Rising.Take(2).ToArray()))
         ' A LocalHostName set on the class is the station of its corrective actions.
