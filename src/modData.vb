@@ -23,7 +23,7 @@ Module modData
             ' homogenized. Single quotes in the part code are doubled so it can sit inside the SQL
             ' literal.
             SumXRSDBar = "Select sum(jobsample.xbar), sum(jobsample.Samplerange), sum(jobsample.Stddeviation),count(*) from jobsample where jobsample.partparacode = '" & Trim(s_PartParaCode).Replace("'", "''") & "' and jobsample.jobserialno = " & Trim(CStr(l_JobSrNo)) & " and jobsample.HomogenizationInd = 'N' and jobsample.sampleno in (select top " & i_RecalSample & " js.SampleNo from Jobsample js where js.partparacode = '" & Trim(s_PartParaCode).Replace("'", "''") & "' and  js.jobserialno = " & Trim(CStr(l_JobSrNo)) & " And js.HomogenizationInd = 'N' order by Js.sampleno)"
-            If l_BRATAVIKSampleNo > 0 Then SumXRSDBar = SumXRSDBar & " And JR.SampleNo>" & CStr(l_BRATAVIKSampleNo)
+            If l_BRATAVIKSampleNo > 0 Then SumXRSDBar = SumXRSDBar & " And jobsample.SampleNo>" & CStr(l_BRATAVIKSampleNo)
         Catch ex As Exception
 
         End Try
@@ -83,17 +83,21 @@ Module modData
 
         Catch ex As Exception
             If ocmCommand IsNot Nothing Then ocmCommand.Dispose()
-
+            Throw
         End Try
 
     End Function
 
-    Public Sub ExecuteNonQueryForDML(s_Sql As String)
+    ' The values, if any, go to the ? markers of s_Sql in order.
+    Public Sub ExecuteNonQueryForDML(s_Sql As String, ParamArray values() As Object)
 
         Dim ocmCommand As OdbcCommand
         Try
 
             ocmCommand = New OdbcCommand(s_Sql, gblCnn)
+            For Each value In values
+                ocmCommand.Parameters.AddWithValue("", value)
+            Next
 
             If gblCnn.State <> ConnectionState.Open Then
                 gblCnn.Open()
@@ -103,15 +107,19 @@ Module modData
             ocmCommand.Dispose()
 
         Catch ex As Exception
-
+            If ocmCommand IsNot Nothing Then ocmCommand.Dispose()
+            Throw
         End Try
 
     End Sub
 
-    Public Function DatasetReturn(s_Sql As String)
+    Public Function DatasetReturn(s_Sql As String, ParamArray values() As Object)
 
 
         Dim OdCmd As New OdbcDataAdapter(s_Sql, gblCnn)
+        For Each value In values
+            OdCmd.SelectCommand.Parameters.AddWithValue("", value)
+        Next
         Dim DsTemp As New DataSet
         Try  'Set connection object
 
@@ -205,13 +213,13 @@ Module modData
 
             sql = "Select CPKLimit,PpkLimit  from XBarSettings"
 
-            Dim dr As OdbcDataReader = ExecuteReaderSelect(sql)
-            ' With no settings row, both limits stay 0 and fall back to the 1.66 default below.
-            If dr.HasRows AndAlso dr.Read() Then
-                CpkValue = dr("CpkLimit")
-                PpkValue = dr("PpkLimit")
-            End If
-            dr.Close()
+            Using dr As OdbcDataReader = ExecuteReaderSelect(sql)
+                ' With no settings row, both limits stay 0 and fall back to the 1.66 default below.
+                If dr.HasRows AndAlso dr.Read() Then
+                    CpkValue = dr("CpkLimit")
+                    PpkValue = dr("PpkLimit")
+                End If
+            End Using
 
             ' The match is case-sensitive. Any other value leaves CapStatus empty, so no colour
             ' branch matches and the result is an empty string.
@@ -235,9 +243,9 @@ Module modData
                 End If
             End If
 
-            ' The process counts as in control when either the mean or the range lies within its
-            ' limits. It counts as out of control only when both lie outside.
-            If (d_XBar >= d_LCL And d_XBar <= d_UCL) Or (d_Range >= d_LCLr And d_Range <= d_UCLr) Then
+            ' The process counts as in control when both the mean and the range lie within their
+            ' limits, and out of control when either lies outside.
+            If (d_XBar >= d_LCL And d_XBar <= d_UCL) And (d_Range >= d_LCLr And d_Range <= d_UCLr) Then
                 SPCStatus = "WIC"
             ElseIf (d_XBar > d_UCL Or d_XBar < d_LCL) Or (d_Range > d_UCLr Or d_Range < d_LCLr) Then
                 SPCStatus = "NIC"

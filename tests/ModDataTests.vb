@@ -9,6 +9,8 @@ Public Class ModDataTests
         Assert.Equal("Y", ProcessStatusColor(12, 9, 11, 0, 1.2, "Ppk", 3, 0, 2))
         Assert.Equal("R", ProcessStatusColor(12, 9, 11, 0, 0.9, "Ppk", 3, 0, 2))
         Assert.Equal("", ProcessStatusColor(10, 9, 11, 1.5, 1.5, "cpk", 1, 0, 2))
+        ' Without a range only the mean decides.
+        Assert.Equal("Y", ProcessStatusColor(12, 9, 11, 1.5, 0, "Cpk"))
         ' A limit of 0 stands for 1.66.
         Exec("update XBarSettings set CpkLimit = 0")
         Assert.Equal("B", ProcessStatusColor(10, 9, 11, 1.5, 0, "Cpk", 1, 0, 2))
@@ -34,7 +36,10 @@ Public Class ModDataTests
         Assert.Contains("partparacode = 'P''1'", sql)
         Assert.Contains("select top 5 ", sql)
         Assert.DoesNotContain("SampleNo>", sql)
-        Assert.EndsWith(" And JR.SampleNo>3", SumXRSDBar(7, "P1", 5, 3))
+        Assert.EndsWith(" And jobsample.SampleNo>3", SumXRSDBar(7, "P1", 5, 3))
+        ' Failures reach the caller.
+        Assert.ThrowsAny(Of OdbcException)(Function() ExecuteReaderSelect("select * from NoSuchTable"))
+        Assert.ThrowsAny(Of OdbcException)(Sub() ExecuteNonQueryForDML("update NoSuchTable set x = 1"))
     End Sub
 
 End Class
