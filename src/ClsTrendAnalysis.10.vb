@@ -387,9 +387,9 @@ Partial Friend Class ClsTrendAnalysis
                 ResettingOfDecisionCorrectiveAction(Trendid, Measure)
 
             End If
-            ' This line is reached on every path that raises no exception, so the form is enabled
-            ' when this method returns, even after the mandatory branch disabled it.
-            Measure.Enabled = True
+            ' The mandatory branch leaves the form disabled, even where the reset enabled it; the
+            ' other branch leaves it enabled.
+            Measure.Enabled = (s_lclLevelTwoMandatory <> "Y")
 
         Catch ex As Exception
         End Try
@@ -468,15 +468,14 @@ Partial Friend Class ClsTrendAnalysis
     Private Sub NoOfTrends()
         Try
             Dim s_lclquery As String
-            Dim odbc_lclcmdData As OdbcDataReader
             s_lclquery = ""
             s_lclquery = " Select count(Trend)as TrendId from Trends "
-            odbc_lclcmdData = ExecuteReaderSelect(s_lclquery)
-            ' When the query returns no rows, i_lclNoOfTrends keeps its earlier value.
-            If odbc_lclcmdData.HasRows Then
-                i_lclNoOfTrends = CShort(odbc_lclcmdData.Item("Trendid"))
-            End If
-            odbc_lclcmdData.Close()
+            Using odbc_lclcmdData As OdbcDataReader = ExecuteReaderSelect(s_lclquery)
+                ' When the query returns no rows, i_lclNoOfTrends keeps its earlier value.
+                If odbc_lclcmdData.HasRows AndAlso odbc_lclcmdData.Read() Then
+                    i_lclNoOfTrends = CShort(odbc_lclcmdData.Item("Trendid"))
+                End If
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -510,6 +509,7 @@ Partial Friend Class ClsTrendAnalysis
                 i_lclInd = i_lclInd + 1
             End If
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
@@ -538,6 +538,7 @@ Partial Friend Class ClsTrendAnalysis
                 i_lclInd = i_lclInd + 1
             End If
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub

@@ -29,7 +29,7 @@ Partial Friend Class ClsTrendAnalysis
 		Ls_GetQuery = ""
 		Ls_GetQuery = "Select * from company"
 		rsRdr = modData.ExecuteReaderSelect(Ls_GetQuery)
-		If rsRdr.HasRows = True Then
+		If rsRdr.HasRows = True AndAlso rsRdr.Read() Then
 			If Not IsDbNull(rsRdr.Item("GlobalTrendSetting")) Then
 				If rsRdr.Item("GlobalTrendSetting") = "Y" Then
 					s_lclSettingStationNo = modData.gblServerName
@@ -241,7 +241,7 @@ Err_:
 		s_lclTrendMessage = ""
 		CustomisedmsgQuery = " Select CustomisedMessage from Trends " & " Where Trend = " & i_Trendid
 		SrChkReaction = modData.ExecuteReaderSelect(CustomisedmsgQuery)
-		If SrChkReaction.HasRows Then
+		If SrChkReaction.HasRows AndAlso SrChkReaction.Read() Then
 			If Not IsDbNull(SrChkReaction.Item("CustomisedMessage")) Then
 				s_lclTrendMessage = SrChkReaction.Item("CustomisedMessage")
 				
@@ -275,7 +275,7 @@ Err_:
 		
 		' Only samples with HomogenizationInd 'N' are read. Quotes in machine and part codes are
 		' doubled so they stay inside the SQL literals.
-		SrRangeRbarQry = " Select xbar,SampleRange From JobSample " & "WHERE jobserialno=" & CStr(l_lclJobSrNo) & " and MachineNo = " & "'" & Replace(s_lclMachineNo, "'", "''") & "'" & " and partparacode=" & "'" & Replace(s_lclPartParaCode, "'", "''") & "'" & " and HomogenizationInd = 'N' and (sampleno) in (" & SamplenoStr & ")"
+		SrRangeRbarQry = " Select xbar,SampleRange From JobSample " & "WHERE jobserialno=" & CStr(l_lclJobSrNo) & " and MachineNo = " & "'" & Replace(s_lclMachineNo, "'", "''") & "'" & " and partparacode=" & "'" & Replace(s_lclPartParaCode, "'", "''") & "'" & " and HomogenizationInd = 'N' and (sampleno) in (" & SamplenoStr & ") order by sampleno"
 		DsRbar = modData.DatasetReturn(SrRangeRbarQry)
 		
 		If DsRbar.Tables(0).Rows.Count > 0 Then
@@ -284,7 +284,7 @@ Err_:
 				
 				CntRows = CShort(DsRbar.Tables(0).Rows.Count - 1)
 				
-				' Walks the returned rows from last to first, treating row order as sample order,
+				' Walks the returned rows, in sample order, from last to first,
 				' and stops at the first range not above d_lclCenterRange.
 				For colno = CShort(LastSampleNos) To CShort(LastSampleNos - Nos + 1) Step -1
 					If DsRbar.Tables(0).Rows(CntRows).Item("SampleRange") > d_lclCenterRange Then
@@ -348,7 +348,7 @@ Err_:
 			SamplenoStr = SamplenoStr & "," & CStr(sample)
 		Next 
 		
-		Query_s = " Select xbar,SampleRange From JobSample " & "WHERE jobserialno=" & CStr(l_lclJobSrNo) & " and MachineNo = " & "'" & Replace(s_lclMachineNo, "'", "''") & "'" & " and partparacode=" & "'" & Replace(s_lclPartParaCode, "'", "''") & "'" & " and HomogenizationInd = 'N' and (sampleno) in (" & SamplenoStr & ")"
+		Query_s = " Select xbar,SampleRange From JobSample " & "WHERE jobserialno=" & CStr(l_lclJobSrNo) & " and MachineNo = " & "'" & Replace(s_lclMachineNo, "'", "''") & "'" & " and partparacode=" & "'" & Replace(s_lclPartParaCode, "'", "''") & "'" & " and HomogenizationInd = 'N' and (sampleno) in (" & SamplenoStr & ") order by sampleno"
 		DsXbar = modData.DatasetReturn(Query_s)
 		
 		If DsXbar.Tables(0).Rows.Count > 0 Then

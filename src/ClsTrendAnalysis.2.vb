@@ -4,7 +4,7 @@ Partial Class ClsTrendAnalysis
     ''' Loads XBar and SampleRange for the sample just before the current one, matched by job
     ''' serial, machine and part parameter code. Only rows with HomogenizationInd 'N' count. Set
     ''' SetJobSrNo, SetMachineNo, SetPartParameterCode and SetSampleNo before calling. Any exception
-    ''' is caught here, so on failure the previous mean, range and count stay as they were.
+    ''' is passed on to the caller.
     ''' </summary>
     Public Sub PreviousMeanRange()
         Try
@@ -26,14 +26,14 @@ Partial Class ClsTrendAnalysis
             ' then not refreshed.
             i_JobSampleCnt = DsJobSample.Tables(0).Rows.Count
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 #Region "Functions And Subs"
     ''' <summary>
     ''' Loads the XBar settings for s_lclSettingStationNo and returns b_lclSettingNotDone. True
     ''' means the station has no usable trend setting. False means the flags, limits and run lengths
-    ''' were loaded. Any exception is caught, and the function then returns its default of False.
+    ''' were loaded. Any exception is caught, and the function then returns True.
     ''' </summary>
     Public Function RaisingTrendSetting() As Boolean
         Try
@@ -129,7 +129,7 @@ Partial Class ClsTrendAnalysis
             ' Cleared after every load that gets this far.
             s_lclActiveForm = ""
         Catch ex As Exception
-
+            b_lclSettingNotDone = True : RaisingTrendSetting = True
         End Try
     End Function
 #End Region

@@ -14,8 +14,8 @@ Partial Class ClsTrendAnalysis
             RaisingTrendSetting()
 
             If s_lclActiveForm = "" Then
-                s_lclUpMeanRuns = "Select UpMeanRuns,DownMeanRuns,UpRangeRuns,DownRangeRuns,GreaterThanMeanRuns,LessThanMeansRuns,GreaterThanRangeRuns, LessThanRangeRuns  from TrendForXBar where  WorkOrderNo = '" & s_lclWorkorderNo & "' and   JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and PartNo = '" & s_lclPartNo & "' and ProcessCode = '" & s_lclProcessCode & "' and  JobSerialno = " & Trim(CStr(l_lclJobSrNo)) & "  and MachineNo = '" & s_lclMachineNo & "' and PartParaCode = '" & s_lclPartParaCode & "' and  JobStartTime = '" & s_lclJobStartTime & "'"
-                DsUpMeanRuns = DatasetReturn(s_lclUpMeanRuns)
+                s_lclUpMeanRuns = "Select UpMeanRuns,DownMeanRuns,UpRangeRuns,DownRangeRuns,GreaterThanMeanRuns,LessThanMeansRuns,GreaterThanRangeRuns, LessThanRangeRuns  from TrendForXBar where  WorkOrderNo = ? and   JobStartDate = ? and StationNo = ? and  WorkOrderDate = ? and PartNo = ? and ProcessCode = ? and  JobSerialno = ?  and MachineNo = ? and PartParaCode = ? and  JobStartTime = ?"
+                DsUpMeanRuns = DatasetReturn(s_lclUpMeanRuns, s_lclWorkorderNo, d_lclJobStartDate, gblLocalHostName, d_lclWorkOrderDate, s_lclPartNo, s_lclProcessCode, l_lclJobSrNo, s_lclMachineNo, s_lclPartParaCode, s_lclJobStartTime)
 
                 If DsUpMeanRuns.Tables(0).Rows.Count > 0 Then         'if exist null then can't read
                     If DsXBarSetting.Tables(0).Rows(0)("TrendsUpMean") = "Y" Or DsXBarSetting.Tables(0).Rows(0)("TrendsUpMeanLevel2") = "Y" Then
@@ -44,8 +44,8 @@ Partial Class ClsTrendAnalysis
                         i_lclLessThanRange = CShort(DsUpMeanRuns.Tables(0).Rows(0)("LessThanRangeRuns"))
                     End If
                     s_lclSqlstr = ""
-                    s_lclSqlstr = " Select xbar,SampleRange From JobSample WHERE jobserialno=" & Trim(CStr(l_lclJobSrNo)) & " and MachineNo = '" & s_lclMachineNo & "' and partparacode='" & s_lclPartParaCode & "' and HomogenizationInd = 'N' order by sampleno"
-                    DsSamplesFormLoad = DatasetReturn(s_lclSqlstr)
+                    s_lclSqlstr = " Select xbar,SampleRange From JobSample WHERE jobserialno=" & Trim(CStr(l_lclJobSrNo)) & " and MachineNo = ? and partparacode= ? and HomogenizationInd = 'N' order by sampleno"
+                    DsSamplesFormLoad = DatasetReturn(s_lclSqlstr, s_lclMachineNo, s_lclPartParaCode)
                     'To store TrendsRunsUp value 
                     If i_lclTrendsRuns > 0 Then                          ' TrendsRuns
                         i_lclTrendsRuns = ReverseRaisingOfTrendsUpMean(l_lclSampleNo, i_lclTrendsRuns)
@@ -118,6 +118,8 @@ Partial Class ClsTrendAnalysis
             End If
             b_lclFormIsLoad = False
         Catch ex As Exception
+            ' Settings that could not be loaded fail the analysis, as a station without them does.
+            b_lclSettingNotDone = True : b_lclFormIsLoad = False
         End Try
     End Function
 

@@ -52,47 +52,47 @@ Partial Class ClsTrendAnalysis
                         If s_lclLocalHostName = "" Then
                             lclSqlCommand = "Insert into CorrectiveAction" & _
                                             "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
-                                            "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values ('" & _
-                                            Trim(s_lclWorkorderNo) & "'," & _
-                                            ChangeDateFormat(d_lclJobStartDate) & ",'" & _
-                                            gblLocalHostName & "', " & _
-                                            ChangeDateFormat(d_lclWorkOrderDate) & ",'" & _
-                                            Trim(s_lclPartNo) & "','" & _
-                                            Trim(s_lclProcessCode) & "', " & _
-                                            Trim(l_lclJobSrNo) & ",'" & _
-                                            Trim(s_lclBatchNo) & "','" & _
-                                            Trim(s_lclMachineNo) & "','" & _
-                                            Trim(s_lclPartParaCode) & "', '" & _
-                                            Trim(s_lclJobStartTime) & "','" & _
-                                            Level & "'," & _
-                                            Trend & "," & _
-                                            l_lclSampleNo & "," & _
-                                            (IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")), ChangeDateFormat(s_lclSampleDate)), ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")))) & ",'" & _
-                                            (IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo)) & "','" & _
-                                            s_lclManned & "')"
-                            ExecuteNonQueryForDML(lclSqlCommand)
+                                            "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                            ExecuteNonQueryForDML(lclSqlCommand, _
+                                            Trim(s_lclWorkorderNo), _
+                                            d_lclJobStartDate, _
+                                            gblLocalHostName, _
+                                            d_lclWorkOrderDate, _
+                                            Trim(s_lclPartNo), _
+                                            Trim(s_lclProcessCode), _
+                                            l_lclJobSrNo, _
+                                            Trim(s_lclBatchNo), _
+                                            Trim(s_lclMachineNo), _
+                                            Trim(s_lclPartParaCode), _
+                                            Trim(s_lclJobStartTime), _
+                                            Level, _
+                                            Trend, _
+                                            l_lclSampleNo, _
+                                            IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", VB6.Format(Date.Now, "mm/dd/yyyy"), s_lclSampleDate), VB6.Format(Date.Now, "mm/dd/yyyy")), _
+                                            IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo), _
+                                            s_lclManned)
                         ElseIf s_lclLocalHostName <> "" Then
                             lclSqlCommand = "Insert into CorrectiveAction" & _
                                             "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
-                                            "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values ('" & _
-                                            Trim(s_lclWorkorderNo) & "'," & _
-                                            ChangeDateFormat(d_lclJobStartDate) & ",'" & _
-                                            s_lclLocalHostName & "', " & _
-                                            ChangeDateFormat(d_lclWorkOrderDate) & ",'" & _
-                                            Trim(s_lclPartNo) & "','" & _
-                                            Trim(s_lclProcessCode) & "'," & _
-                                            Trim(l_lclJobSrNo) & ",'" & _
-                                            Trim(s_lclBatchNo) & "','" & _
-                                            Trim(s_lclMachineNo) & "','" & _
-                                            Trim(s_lclPartParaCode) & "','" & _
-                                            Trim(s_lclJobStartTime) & "', '" & _
-                                            Level & "'," & _
-                                            Trend & "," & _
-                                            l_lclSampleNo & "," & _
-                                            (IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")), ChangeDateFormat(s_lclSampleDate)), ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")))) & ",'" & _
-                                            (IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo)) & "','" & _
-                                            s_lclManned & "')"
-                            ExecuteNonQueryForDML(lclSqlCommand)
+                                            "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                            ExecuteNonQueryForDML(lclSqlCommand, _
+                                            Trim(s_lclWorkorderNo), _
+                                            d_lclJobStartDate, _
+                                            s_lclLocalHostName, _
+                                            d_lclWorkOrderDate, _
+                                            Trim(s_lclPartNo), _
+                                            Trim(s_lclProcessCode), _
+                                            l_lclJobSrNo, _
+                                            Trim(s_lclBatchNo), _
+                                            Trim(s_lclMachineNo), _
+                                            Trim(s_lclPartParaCode), _
+                                            Trim(s_lclJobStartTime), _
+                                            Level, _
+                                            Trend, _
+                                            l_lclSampleNo, _
+                                            IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", VB6.Format(Date.Now, "mm/dd/yyyy"), s_lclSampleDate), VB6.Format(Date.Now, "mm/dd/yyyy")), _
+                                            IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo), _
+                                            s_lclManned)
 
                         End If
                     End If
@@ -103,25 +103,25 @@ Partial Class ClsTrendAnalysis
                             If s_lclLocalHostName = "" Then
                                 lclSqlCommand = "Insert into CorrectiveAction" & _
                                                 "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
-                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values ('" & _
-                                                Trim(s_lclWorkorderNo) & "'," & _
-                                                ChangeDateFormat(d_lclJobStartDate) & ",'" & _
-                                                gblLocalHostName & "', " & _
-                                                ChangeDateFormat(d_lclWorkOrderDate) & ",'" & _
-                                                Trim(s_lclPartNo) & "','" & _
-                                                Trim(s_lclProcessCode) & "'," & _
-                                                Trim(l_lclJobSrNo) & ",'" & _
-                                                Trim(s_lclBatchNo) & "','" & _
-                                                Trim(s_lclMachineNo) & "','" & _
-                                                Trim(s_lclPartParaCode) & "','" & _
-                                                Trim(s_lclJobStartTime) & "','" & _
-                                                Level & "'," & _
-                                                Trend & "," & _
-                                                l_lclSampleNo & "," & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")), ChangeDateFormat(s_lclSampleDate)), ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")))) & ",'" & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo)) & "','" & _
-                                                s_lclManned & "')"
-                                ExecuteNonQueryForDML(lclSqlCommand)
+                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                                ExecuteNonQueryForDML(lclSqlCommand, _
+                                                Trim(s_lclWorkorderNo), _
+                                                d_lclJobStartDate, _
+                                                gblLocalHostName, _
+                                                d_lclWorkOrderDate, _
+                                                Trim(s_lclPartNo), _
+                                                Trim(s_lclProcessCode), _
+                                                l_lclJobSrNo, _
+                                                Trim(s_lclBatchNo), _
+                                                Trim(s_lclMachineNo), _
+                                                Trim(s_lclPartParaCode), _
+                                                Trim(s_lclJobStartTime), _
+                                                Level, _
+                                                Trend, _
+                                                l_lclSampleNo, _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", VB6.Format(Date.Now, "mm/dd/yyyy"), s_lclSampleDate), VB6.Format(Date.Now, "mm/dd/yyyy")), _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo), _
+                                                s_lclManned)
 
 
                             ElseIf s_lclLocalHostName <> "" Then
@@ -129,76 +129,75 @@ Partial Class ClsTrendAnalysis
 
                                 lclSqlCommand = "Insert into CorrectiveAction" & _
                                                 "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
-                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values ('" & _
-                                                Trim(s_lclWorkorderNo) & "'," & _
-                                                ChangeDateFormat(d_lclJobStartDate) & ",'" & _
-                                                s_lclLocalHostName & "'," & _
-                                                ChangeDateFormat(d_lclWorkOrderDate) & ",'" & _
-                                                Trim(s_lclPartNo) & "','" & _
-                                                Trim(s_lclProcessCode) & "'," & _
-                                                Trim(l_lclJobSrNo) & ",'" & _
-                                                Trim(s_lclBatchNo) & "','" & _
-                                                Trim(s_lclMachineNo) & "','" & _
-                                                Trim(s_lclPartParaCode) & "','" & _
-                                                Trim(s_lclJobStartTime) & "','" & _
-                                                Level & "'," & _
-                                                Trend & "," & _
-                                                 l_lclSampleNo & "," & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")), ChangeDateFormat(s_lclSampleDate)), ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")))) & ",'" & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo)) & "','" & _
-                                                s_lclManned & "')"
-                                ExecuteNonQueryForDML(lclSqlCommand)
+                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned) values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                                ExecuteNonQueryForDML(lclSqlCommand, _
+                                                Trim(s_lclWorkorderNo), _
+                                                d_lclJobStartDate, _
+                                                s_lclLocalHostName, _
+                                                d_lclWorkOrderDate, _
+                                                Trim(s_lclPartNo), _
+                                                Trim(s_lclProcessCode), _
+                                                l_lclJobSrNo, _
+                                                Trim(s_lclBatchNo), _
+                                                Trim(s_lclMachineNo), _
+                                                Trim(s_lclPartParaCode), _
+                                                Trim(s_lclJobStartTime), _
+                                                Level, _
+                                                Trend, _
+                                                l_lclSampleNo, _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", VB6.Format(Date.Now, "mm/dd/yyyy"), s_lclSampleDate), VB6.Format(Date.Now, "mm/dd/yyyy")), _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo), _
+                                                s_lclManned)
 
                             End If
                         Case Else '  'Upward Run,' Downward Run,' Upward Run,' Upward Run,'upward/downward trend, greater less mean
                             If s_lclLocalHostName = "" Then
                                 lclSqlCommand = "Insert into CorrectiveAction" & _
                                                 "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
-                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned,TrendSampleNos) values ('" & _
-                                                Trim(s_lclWorkorderNo) & "'," & _
-                                                ChangeDateFormat(d_lclJobStartDate) & ",'" & _
-                                                gblLocalHostName & "'," & _
-                                                ChangeDateFormat(d_lclWorkOrderDate) & ",'" & _
-                                                Trim(s_lclPartNo) & "','" & _
-                                                Trim(s_lclProcessCode) & "'," & _
-                                                Trim(l_lclJobSrNo) & ", '" & _
-                                                Trim(s_lclBatchNo) & "','" & _
-                                                Trim(s_lclMachineNo) & "','" & _
-                                                Trim(s_lclPartParaCode) & "','" & _
-                                                Trim(s_lclJobStartTime) & "','" & _
-                                                Level & "'," & _
-                                                Trend & "," & _
-                                                l_lclSampleNo & "," & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")), ChangeDateFormat(s_lclSampleDate)), ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")))) & ",'" & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo)) & "','" & _
-                                                s_lclManned & "','" & _
-                                                localTrendNumbers & "')"
-                                ExecuteNonQueryForDML(lclSqlCommand)
+                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned,TrendSampleNos) values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                                ExecuteNonQueryForDML(lclSqlCommand, _
+                                                Trim(s_lclWorkorderNo), _
+                                                d_lclJobStartDate, _
+                                                gblLocalHostName, _
+                                                d_lclWorkOrderDate, _
+                                                Trim(s_lclPartNo), _
+                                                Trim(s_lclProcessCode), _
+                                                l_lclJobSrNo, _
+                                                Trim(s_lclBatchNo), _
+                                                Trim(s_lclMachineNo), _
+                                                Trim(s_lclPartParaCode), _
+                                                Trim(s_lclJobStartTime), _
+                                                Level, _
+                                                Trend, _
+                                                l_lclSampleNo, _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", VB6.Format(Date.Now, "mm/dd/yyyy"), s_lclSampleDate), VB6.Format(Date.Now, "mm/dd/yyyy")), _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo), _
+                                                s_lclManned, _
+                                                localTrendNumbers)
 
                             ElseIf s_lclLocalHostName <> "" Then
                                 lclSqlCommand = "Insert into CorrectiveAction" & _
                                                 "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
-                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned,TrendSampleNos) values ('" & _
-                                                Trim(s_lclWorkorderNo) & "'," & _
-                                                ChangeDateFormat(d_lclJobStartDate) & ",'" & _
-                                                s_lclLocalHostName & "',"
-                                lclSqlCommand = lclSqlCommand & _
-                                                ChangeDateFormat(d_lclWorkOrderDate) & ",'" & _
-                                                Trim(s_lclPartNo) & "','" & _
-                                                Trim(s_lclProcessCode) & "'," & _
-                                                Trim(l_lclJobSrNo) & ",'" & _
-                                                Trim(s_lclBatchNo) & "','" & _
-                                                Trim(s_lclMachineNo) & "','" & _
-                                                Trim(s_lclPartParaCode) & "','" & _
-                                                Trim(s_lclJobStartTime) & "','" & _
-                                                Level & "'," & _
-                                                Trend & "," & _
-                                                l_lclSampleNo & "," & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")), ChangeDateFormat(s_lclSampleDate)), ChangeDateFormat(VB6.Format(Date.Now, "mm/dd/yyyy")))) & ",'" & _
-                                (IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo)) & "','" & _
-                                                s_lclManned & "','" & _
-                                                localTrendNumbers & "')"
-                                ExecuteNonQueryForDML(lclSqlCommand)
+                                                "JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,Levels,Trend,SampleNo,Sampledate,sampletime,Manned,TrendSampleNos) values (?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?,?)"
+                                ExecuteNonQueryForDML(lclSqlCommand, _
+                                                Trim(s_lclWorkorderNo), _
+                                                d_lclJobStartDate, _
+                                                s_lclLocalHostName, _
+                                                d_lclWorkOrderDate, _
+                                                Trim(s_lclPartNo), _
+                                                Trim(s_lclProcessCode), _
+                                                l_lclJobSrNo, _
+                                                Trim(s_lclBatchNo), _
+                                                Trim(s_lclMachineNo), _
+                                                Trim(s_lclPartParaCode), _
+                                                Trim(s_lclJobStartTime), _
+                                                Level, _
+                                                Trend, _
+                                                l_lclSampleNo, _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleDate = "", VB6.Format(Date.Now, "mm/dd/yyyy"), s_lclSampleDate), VB6.Format(Date.Now, "mm/dd/yyyy")), _
+                                                IIf(g_SellanexCommonFile, IIf(s_lclSampleTime = "", lclcaTimeinfo, s_lclSampleTime), lclcaTimeinfo), _
+                                                s_lclManned, _
+                                                localTrendNumbers)
                             End If
 
                     End Select
@@ -210,7 +209,7 @@ Partial Class ClsTrendAnalysis
 
             End If
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 End Class

@@ -14,8 +14,7 @@ Partial Friend Class ClsTrendAnalysis
     ''' <summary>
     ''' Writes UpMeanRuns and DownMeanRuns for the current job. It updates the row if one exists and
     ''' inserts one otherwise. The key fields and counters must be set before the call. It always
-    ''' returns Nothing. Any exception is caught and dropped, so a failed query leaves the counts
-    ''' unsaved with no signal to the caller.
+    ''' returns Nothing. Any exception is passed on to the caller.
     ''' </summary>
     Public Function TrendUpDownMeanRuns()
 
@@ -53,11 +52,12 @@ Partial Friend Class ClsTrendAnalysis
                 ExecuteNonQueryForDML(lc_QueryUpdate)
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Function
     ''' <summary>
     ''' Same lookup-then-update-or-insert pattern as TrendUpDownMeanRuns, but it writes UpRangeRuns
-    ''' and DownRangeRuns. It always returns Nothing, and any exception is caught and dropped.
+    ''' and DownRangeRuns. It always returns Nothing, and any exception is passed on.
     ''' </summary>
     Public Function TrendUpDownRangeRuns()
         Try
@@ -86,6 +86,7 @@ Partial Friend Class ClsTrendAnalysis
 
             End If
         Catch ex As Exception
+            Throw
         End Try
     End Function
 
@@ -93,7 +94,7 @@ Partial Friend Class ClsTrendAnalysis
     ''' <summary>
     ''' Saves the counts of runs above and below the mean into GreaterThanMeanRuns and
     ''' LessThanMeansRuns. It uses the same key and the same update-or-insert rule as the other
-    ''' methods. Any exception is caught and dropped.
+    ''' methods. Any exception is passed on.
     ''' </summary>
     Private Sub GreaterLessthanMean()
         Try
@@ -120,6 +121,7 @@ Partial Friend Class ClsTrendAnalysis
 
             End If
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub
@@ -127,7 +129,7 @@ Partial Friend Class ClsTrendAnalysis
     ''' <summary>
     ''' Saves the counts of runs above and below the range into GreaterThanRangeRuns and
     ''' LessThanRangeRuns. It uses the same key and the same update-or-insert rule. Any exception is
-    ''' caught and dropped.
+    ''' passed on.
     ''' </summary>
     Private Sub GreaterLessthanRange()
         Try
@@ -152,6 +154,7 @@ Partial Friend Class ClsTrendAnalysis
 
             End If
         Catch ex As Exception
+            Throw
         End Try
 
     End Sub

@@ -43,8 +43,8 @@ Partial Friend Class ClsTrendAnalysis
                 If DsZoneForRange.Tables(0).Rows.Count >= 10 Then
                     i_lclCntANeg = DsZoneForRange.Tables(0).Rows.Count - 10
                     i_lclCntANeg = i_lclCntANeg + 1
-                    ' Neither i nor the offsets change inside the loop. Each "offset <= i" test
-                    ' below therefore turns its zone on or off for the whole pass, not row by row.
+                    ' i moves on with the rows in the loop below, so each "offset <= i" test counts
+                    ' its zone only over the last rows, from the offset on.
                     i = i_lclCntANeg
                     '-----Population is of 10 rows or more
                     i_lclTemp = DsZoneForRange.Tables(0).Rows.Count - 7
@@ -90,6 +90,7 @@ Partial Friend Class ClsTrendAnalysis
 
             ' Every row is scanned here, unlike the mean pass, which can start part way through.
             For i_lclCounter = 0 To DsZoneForRange.Tables(0).Rows.Count - 1
+                i = i_lclCounter + 1
 
                 '---Zone range Plus c
                 If (s_lclTrendsZoneCRange = "Y") Then
@@ -223,6 +224,7 @@ Partial Friend Class ClsTrendAnalysis
             Next i_lclCounter
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
@@ -280,7 +282,7 @@ Partial Friend Class ClsTrendAnalysis
             End If
             ' With 12 rows and zone C on, i_lclCntC is 4 and rows 4 to 11 are examined. An
             ' exception anywhere, such as a null XBar or an index past the array bounds, ends the
-            ' pass through the empty Catch. Counts and entries recorded up to that point are kept.
+            ' pass and is passed on. Counts and entries recorded up to that point are kept.
             For i_lclCounter1 = i_lclCntC To DsZoneForMean.Tables(0).Rows.Count - 1
 
                 '---Zone c Plus 
@@ -500,6 +502,7 @@ Partial Friend Class ClsTrendAnalysis
             Next i_lclCounter1
 
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 

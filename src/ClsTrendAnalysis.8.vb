@@ -16,8 +16,8 @@ Partial Friend Class ClsTrendAnalysis
     ''' </summary>
     Private Sub RaisingOfTrendsGreaterLessThanMean()
 
-        ' Any exception ends this pass silently, leaving the counters, the level markers and
-        ' i_lclInd as they were changed up to that point.
+        ' Any exception ends this pass and is passed on, leaving the counters, the level markers
+        ' and i_lclInd as they were changed up to that point.
         Try
             ' With no recalculation interval, a zero count is raised to one, so the first
             ' qualifying pair of samples (previous and current) gives a count of two. The check
@@ -243,7 +243,7 @@ Partial Friend Class ClsTrendAnalysis
                 GreaterLessthanMean()
             End If
         Catch ex As Exception
-
+            Throw
         End Try
 
 

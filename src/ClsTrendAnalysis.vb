@@ -277,7 +277,9 @@ Partial Friend Class ClsTrendAnalysis
 
             Return VB6.CopyArray(i_lclarrTrendsIdAndLevels)
         Catch ex As Exception
-
+            ' A failed rule fails the analysis; the trends found before it are still returned.
+            b_lclTrendAnalysisSuccess = False
+            Return VB6.CopyArray(i_lclarrTrendsIdAndLevels)
         End Try
 
 

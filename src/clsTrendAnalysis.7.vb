@@ -4,7 +4,7 @@ Partial Friend Class ClsTrendAnalysis
 ''' <summary>
 ''' Processes one mean reading against d_lclPrevMean. The counters persist between calls, so each
 ''' call extends, clears or records a run. It always returns Nothing, and any exception is
-''' swallowed.
+''' passed on.
 ''' </summary>
 Public Function RaisingOfTrendsUpDownRunsMean()
     Try
@@ -129,8 +129,7 @@ Public Function RaisingOfTrendsUpDownRunsMean()
                     Call InsertIntoCorrectiveAction(i_lclLevels, i_lclTrend)
                     ' Nothing in these two methods resets i_lclInd, and it grows by one per
                     ' recorded trend. If it passes the array's last column, the assignment throws,
-                    ' and the empty Catch ends the call before the counters are cleared or the
-                    ' follow-up call runs.
+                    ' and the call ends before the counters are cleared or the follow-up call runs.
                     i_lclarrTrendsIdAndLevels(0, i_lclInd) = i_lclLevels
                     i_lclarrTrendsIdAndLevels(1, i_lclInd) = i_lclTrend
                     i_lclInd = i_lclInd + 1
@@ -214,7 +213,7 @@ Public Function RaisingOfTrendsUpDownRunsMean()
             Call TrendUpDownMeanRuns()
         End If
     Catch ex As Exception
-
+        Throw
     End Try
 End Function
 
@@ -382,7 +381,7 @@ Private Sub RaisingOfTrendsUpDownRunsRange()
             Call TrendUpDownRangeRuns()
         End If
     Catch ex As Exception
-
+        Throw
     End Try
 End Sub
 

@@ -191,7 +191,7 @@ Partial Friend Class ClsTrendAnalysis
 				GreaterLessthanRange()
 			End If
 		Catch ex As Exception
-			
+			Throw
 		End Try
 	End Sub
 	''' <summary>
@@ -254,7 +254,7 @@ Partial Friend Class ClsTrendAnalysis
 				Next l_lclLoop
 			End If
 		Catch ex As Exception
-			
+			Throw
 		End Try
 	End Sub
 	Public Sub PointsOutsideLimitForMean()
@@ -290,7 +290,7 @@ Partial Friend Class ClsTrendAnalysis
 				End If
 			End If
 		Catch ex As Exception
-			
+			Throw
 		End Try
 	End Sub
 	Public Sub PointsOutsideLimitForRange()
@@ -307,7 +307,7 @@ Partial Friend Class ClsTrendAnalysis
 				End If
 			End If
 		Catch ex As Exception
-			
+			Throw
 		End Try
 	End Sub
 	Private Sub SettingOfTrendsIdAndLevelsToZero()

@@ -11,10 +11,11 @@ Public Class MessageTests
         Dim trends = t.TrendAnalysis()
         Assert.Equal("2/4 1/12", Found(trends))
         Assert.Equal("5,0,0,0,0,0,0,0", Counts())
-        Using measure As New Form With {.Enabled = False}
+        Using measure As New Form
             Assert.Equal({"P1: Level - 2 - Rising run of means", "P1: Means in the middle third"},
                          Boxes(Sub() t.RaisingOfTrendMessage(trends, measure), measure))
-            Assert.True(measure.Enabled)
+            ' A mandatory level 2 trend leaves the measuring form disabled.
+            Assert.False(measure.Enabled)
         End Using
         Assert.Equal("0,0,0,0,0,0,0,0", Counts())
     End Sub

@@ -33,9 +33,12 @@ Public Class RunCountTests
     Public Sub CountOfTheLastSamplesAboveOrBelowTheCentreLine()
         Dim means = {10.1, 9.8, 9.9, 10.2, 10.3}
         Dim ranges = {1.1, 0.8, 0.9, 1.2, 1.3}
-        For i = 0 To 4
+        ' Stored last first and read by a table scan: the samples are still taken in their order.
+        For i = 4 To 0 Step -1
             Store(i + 1, means(i), ranges(i))
         Next
+        Exec("set enable_indexscan = off")
+        Exec("set enable_bitmapscan = off")
         Dim t = NewAnalysis(5, 10.3, 1.3)
         ' Counting stops at the first sample on the other side.
         Assert.Equal(2S, t.MeanGreaterLessXBar(5, 4, "G"))
@@ -43,6 +46,7 @@ Public Class RunCountTests
         Assert.Equal(2S, t.MeanGreaterLessXBar(3, 2, "L"))
         Assert.Equal(2S, t.RangeGreaterLessRBar(3, 2, "L"))
         Assert.Equal(0S, t.RangeGreaterLessRBar(5, 2, "L"))
+        Exec("reset all")
     End Sub
 
 End Class

@@ -9,6 +9,19 @@ Public Class TrendAnalysisTests
         Assert.Equal("1/2", Analyse(1, 11.5))
         Assert.Equal("1/2@1", Actions())
         Assert.Equal(Station, Query("select StationNo from CorrectiveAction").Rows(0)(0))
+        ' A quote in the job's fields is stored as it is.
+        Store(2, 11.5)
+        Dim t = NewAnalysis(2, 11.5, 1)
+        t.SetWorkOrderNo = "WO'2"
+        Assert.Equal("1/2", Found(t.TrendAnalysis()))
+        Assert.True(t.TrendAnalysisSuccess)
+        Assert.Equal("WO'2", Query("select WorkOrderNo from CorrectiveAction where SampleNo = 2").Rows(0)(0))
+        ' A corrective action that can't be stored fails the analysis.
+        Store(3, 11.5)
+        t = NewAnalysis(3, 11.5, 1)
+        t.SetWorkOrderNo = New String("W"c, 60)
+        Assert.Equal("", Found(t.TrendAnalysis()))
+        Assert.False(t.TrendAnalysisSuccess)
     End Sub
 
     <Fact>
@@ -83,6 +96,9 @@ Public Class TrendAnalysisTests
         Assert.Equal("||||||1/20", Run(tens.Take(7).ToArray(), {1.1, 1.1, 1.1, 1.1, 1.1, 1.1, 1.1}))
         Restart("ZoneCRange", "Y")
         Assert.Equal("|||||||||1/21", Run(tens, {0.9, 0.9, 0.9, 0.9, 0.9, 0.9, 0.9, 0.9, 0.9, 0.9}))
+        ' From ten samples on, the last seven above the centre line still raise trend 20.
+        Restart("ZoneCRange", "Y")
+        Assert.Equal("|||||||||1/20", Run(tens, {0.9, 0.9, 0.9, 1.1, 1.1, 1.1, 1.1, 1.1, 1.1, 1.1}))
     End Sub
 
     <Fact>
@@ -120,6 +136,25 @@ Public Class TrendAnalysisTests
         ' A LocalHostName set on the class is the station of its corrective actions.
         Assert.Equal("1/2", Analyse(3, 8.5, 1, Sub(c) c.LocalHostName = "ST9"))
         Assert.Equal("ST1 ST9", String.Join(" ", Query("select StationNo from CorrectiveAction order by SampleNo").Rows.Cast(Of DataRow).Select(Function(r) r(0))))
+        ' A run length or a stored run count with no value fails the analysis.
+        Restart("TrendsUpMean", "Y")
+        Exec("alter table XBarSettings alter column Runs drop not null")
+        Exec("alter table TrendForXBar alter column UpMeanRuns drop not null")
+        Try
+            Exec("update XBarSettings set Runs = null")
+            t = NewAnalysis(1, 10, 1)
+            t.TrendAnalysis()
+            Assert.False(t.TrendAnalysisSuccess)
+            Exec("update XBarSettings set Runs = 0")
+            Exec("insert into TrendForXBar values ('WO1', ?, 'ST1', ?, 'PN1', 'PC1', 7, 'B1', 'M1', 'P1', '08:30', null, 0, 0, 0, 0, 0, 0, 0)", #12/1/2026#, #11/30/2026#)
+            t = NewAnalysis(1, 10, 1)
+            t.TrendAnalysis()
+            Assert.False(t.TrendAnalysisSuccess)
+        Finally
+            Dispose()
+            Exec("alter table XBarSettings alter column Runs set not null")
+            Exec("alter table TrendForXBar alter column UpMeanRuns set not null")
+        End Try
     End Sub
 
 End Class
