@@ -99,10 +99,10 @@ err_:
 		If DecValLen <> 0 Then
 			DecValLen = Len(CharVal) - DecValLen
 		End If
-		' Longer fractions are rounded rather than padded. Math.Round with no mode rounds an exact
+		' Longer fractions are rounded to Precision decimals. Math.Round with no mode rounds an exact
 		' half to the even digit.
 		If DecValLen > Precision Then
-			DecToString = CStr(System.Math.Round(CDbl(CharVal), CInt(Precision)))
+			DecToString = System.Math.Round(CDbl(CharVal), CInt(Precision)).ToString("F" & Precision)
 			Exit Function
 		ElseIf DecValLen = 0 Then 
 			DecToString = CharVal & "." & New String("0", CInt(Precision))
