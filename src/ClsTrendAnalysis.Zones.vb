@@ -11,15 +11,15 @@ Partial Friend Class ClsTrendAnalysis
     Private Sub ZoneAnalysisForRange()
         Try
             Dim s_lclSql As String = ""
-            Dim i_lclCntA As Short = 0
-            Dim i_lclCntB As Short = 0
-            Dim i_lclCntANeg As Short = 0
-            Dim i_lclCntBNeg As Short = 0
-            Dim i_lclCntCNeg As Short = 0
-            Dim i_lclTemp As Short = 0
+            Dim i_lclStartBMinus As Short = 0
+            Dim i_lclStartAMinus As Short = 0
+            Dim i_lclStartCMinus As Short = 0
+            Dim i_lclStartBPlus As Short = 0
+            Dim i_lclStartAPlus As Short = 0
+            Dim i_lclStartCPlus As Short = 0
             Dim i As Short = 0
             Dim i_lclCounter As Short = 0
-            Dim t_img As Object
+            Dim o_lclValue As Object
 
             ' b_lclSettingNotDone is read only after InitializeZone returns, so that call decides
             ' whether any query or counting happens.
@@ -41,26 +41,22 @@ Partial Friend Class ClsTrendAnalysis
             If ((DsZoneForRange.Tables(0).Rows.Count >= 10 Or DsZoneForRange.Tables(0).Rows.Count >= 7) And _
             s_lclTrendsZoneCRange = "Y") Then
                 If DsZoneForRange.Tables(0).Rows.Count >= 10 Then
-                    i_lclCntANeg = DsZoneForRange.Tables(0).Rows.Count - 10
-                    i_lclCntANeg = i_lclCntANeg + 1
-                    ' i moves on with the rows in the loop below, so each "offset <= i" test counts
-                    ' its zone only over the last rows, from the offset on.
-                    i = i_lclCntANeg
+                    i_lclStartCMinus = DsZoneForRange.Tables(0).Rows.Count - 10
+                    i_lclStartCMinus = i_lclStartCMinus + 1
                     '-----Population is of 10 rows or more
-                    i_lclTemp = DsZoneForRange.Tables(0).Rows.Count - 7
-                    i_lclCntA = DsZoneForRange.Tables(0).Rows.Count - 6
-                    i_lclCntBNeg = DsZoneForRange.Tables(0).Rows.Count - 3
-                    i_lclCntB = DsZoneForRange.Tables(0).Rows.Count - 4
-                    i_lclCntCNeg = DsZoneForRange.Tables(0).Rows.Count - 2
+                    i_lclStartCPlus = DsZoneForRange.Tables(0).Rows.Count - 7
+                    i_lclStartBMinus = DsZoneForRange.Tables(0).Rows.Count - 6
+                    i_lclStartBPlus = DsZoneForRange.Tables(0).Rows.Count - 3
+                    i_lclStartAMinus = DsZoneForRange.Tables(0).Rows.Count - 4
+                    i_lclStartAPlus = DsZoneForRange.Tables(0).Rows.Count - 2
                 Else
                     '-----Population is between 7 to 9
-                    i_lclTemp = DsZoneForRange.Tables(0).Rows.Count - 7
-                    i_lclTemp = i_lclTemp + 1
-                    i = i_lclTemp
-                    i_lclCntA = DsZoneForRange.Tables(0).Rows.Count - 6
-                    i_lclCntBNeg = DsZoneForRange.Tables(0).Rows.Count - 3
-                    i_lclCntB = DsZoneForRange.Tables(0).Rows.Count - 4
-                    i_lclCntCNeg = DsZoneForRange.Tables(0).Rows.Count - 2
+                    i_lclStartCPlus = DsZoneForRange.Tables(0).Rows.Count - 7
+                    i_lclStartCPlus = i_lclStartCPlus + 1
+                    i_lclStartBMinus = DsZoneForRange.Tables(0).Rows.Count - 6
+                    i_lclStartBPlus = DsZoneForRange.Tables(0).Rows.Count - 3
+                    i_lclStartAMinus = DsZoneForRange.Tables(0).Rows.Count - 4
+                    i_lclStartAPlus = DsZoneForRange.Tables(0).Rows.Count - 2
                 End If
             Else
                 ' The shorter windows apply only when zone C for range is off or has fewer than 7
@@ -68,46 +64,45 @@ Partial Friend Class ClsTrendAnalysis
                 If (DsZoneForRange.Tables(0).Rows.Count >= 6 And _
                 s_lclTrendsZoneBRange = "Y") Then
                     '---Population is of 6 rows or more
-                    i_lclCntA = DsZoneForRange.Tables(0).Rows.Count - 6
-                    i_lclCntA = i_lclCntA + 1
-                    i = i_lclCntA
-                    i_lclCntBNeg = DsZoneForRange.Tables(0).Rows.Count - 3
-                    i_lclCntB = DsZoneForRange.Tables(0).Rows.Count - 4
-                    i_lclCntCNeg = DsZoneForRange.Tables(0).Rows.Count - 2
+                    i_lclStartBMinus = DsZoneForRange.Tables(0).Rows.Count - 6
+                    i_lclStartBMinus = i_lclStartBMinus + 1
+                    i_lclStartBPlus = DsZoneForRange.Tables(0).Rows.Count - 3
+                    i_lclStartAMinus = DsZoneForRange.Tables(0).Rows.Count - 4
+                    i_lclStartAPlus = DsZoneForRange.Tables(0).Rows.Count - 2
                 Else
-                    ' With fewer than 4 rows, or with every range flag off, the offsets and i all
-                    ' stay 0.
+                    ' With fewer than 4 rows, or with every range flag off, the offsets all stay 0.
                     If (DsZoneForRange.Tables(0).Rows.Count >= 4 And _
                     s_lclTrendsZoneARange = "Y") Then
                         '----For population of 4 rows or more
-                        i_lclCntB = DsZoneForRange.Tables(0).Rows.Count - 4
-                        i_lclCntB = i_lclCntB + 1
-                        i = i_lclCntB
-                        i_lclCntCNeg = DsZoneForRange.Tables(0).Rows.Count - 2
+                        i_lclStartAMinus = DsZoneForRange.Tables(0).Rows.Count - 4
+                        i_lclStartAMinus = i_lclStartAMinus + 1
+                        i_lclStartAPlus = DsZoneForRange.Tables(0).Rows.Count - 2
                     End If
                 End If
             End If
 
             ' Every row is scanned here, unlike the mean pass, which can start part way through.
+            ' i follows the rows, so each "offset <= i" test counts its zone only over the last
+            ' rows, from the offset on.
             For i_lclCounter = 0 To DsZoneForRange.Tables(0).Rows.Count - 1
                 i = i_lclCounter + 1
 
                 '---Zone range Plus c
                 If (s_lclTrendsZoneCRange = "Y") Then
-                    t_img = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
+                    o_lclValue = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
                     ' The midpoint between the limits. For example, with UCLr 12 and LCLr 0 it is
                     ' 12 - 12*3/6 = 6. Because >= is tested first, a value exactly on the midpoint
                     ' counts toward the plus run. The boundary is turned into text by DecToString
                     ' and read back as Double, so the comparison uses the precision that call
                     ' produces.
-                    If ((t_img >= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 3) / 6, i_lclPrecision))) And _
-                    (i_lclTemp <= i)) Then
+                    If ((o_lclValue >= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 3) / 6, i_lclPrecision))) And _
+                    (i_lclStartCPlus <= i)) Then
                         i_lclZoneRangeCPlus = i_lclZoneRangeCPlus + 1
                         i_lclZoneRangeCMinus = 0
                     Else
-                        t_img = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
-                        If ((t_img <= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 3) / 6, i_lclPrecision))) And _
-                        (i_lclCntANeg <= i)) Then
+                        o_lclValue = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
+                        If ((o_lclValue <= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 3) / 6, i_lclPrecision))) And _
+                        (i_lclStartCMinus <= i)) Then
                             i_lclZoneRangeCMinus = i_lclZoneRangeCMinus + 1
                             i_lclZoneRangeCPlus = 0
                         End If
@@ -138,11 +133,11 @@ Partial Friend Class ClsTrendAnalysis
 
                 '---Zone range Plus b
                 If (s_lclTrendsZoneBRange = "Y") Then
-                    t_img = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
+                    o_lclValue = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
                     ' One third of the span below the upper limit. With UCLr 12 and LCLr 0 this is
                     ' 8. A point below it breaks the plus run.
-                    If ((t_img >= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 2) / 6, i_lclPrecision))) And _
-                    (i_lclCntBNeg <= i)) Then
+                    If ((o_lclValue >= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 2) / 6, i_lclPrecision))) And _
+                    (i_lclStartBPlus <= i)) Then
                         i_lclZoneRangeBPlus = i_lclZoneRangeBPlus + 1
                         ' The count is cleared when it fires, so a longer run records trend 22
                         ' again every third point.
@@ -159,11 +154,11 @@ Partial Friend Class ClsTrendAnalysis
                     Else
                         i_lclZoneRangeBPlus = 0
                     End If
-                    t_img = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
+                    o_lclValue = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
                     ' One third of the span above the lower limit. With UCLr 12 and LCLr 0 this is
                     ' 4.
-                    If ((t_img <= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 4) / 6, i_lclPrecision))) And _
-                    (i_lclCntA <= i)) Then
+                    If ((o_lclValue <= CDbl(DecToString(d_lclUCLr - ((d_lclUCLr - d_lclLCLr) * 4) / 6, i_lclPrecision))) And _
+                    (i_lclStartBMinus <= i)) Then
                         i_lclZoneRangeBMinus = i_lclZoneRangeBMinus + 1
                         If i_lclZoneRangeBMinus = 6 Then
                             '--- 6 Consecutive points in zone b and minus
@@ -182,11 +177,11 @@ Partial Friend Class ClsTrendAnalysis
 
                 '---Zone range Plus a
                 If (s_lclTrendsZoneARange = "Y") Then
-                    t_img = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
+                    o_lclValue = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
                     ' One sixth of the span below the upper limit. With UCLr 12 and LCLr 0 this is
                     ' 10.
-                    If ((t_img >= CDbl(DecToString(d_lclUCLr - (d_lclUCLr - d_lclLCLr) * 1 / 6, i_lclPrecision))) And _
-                    (i_lclCntCNeg <= i)) Then
+                    If ((o_lclValue >= CDbl(DecToString(d_lclUCLr - (d_lclUCLr - d_lclLCLr) * 1 / 6, i_lclPrecision))) And _
+                    (i_lclStartAPlus <= i)) Then
                         i_lclZoneRangeAPlus = i_lclZoneRangeAPlus + 1
                         If i_lclZoneRangeAPlus = 2 Then
                             '--- 2 Consecutive points in zone A and plus
@@ -201,11 +196,11 @@ Partial Friend Class ClsTrendAnalysis
                     Else
                         i_lclZoneRangeAPlus = 0
                     End If
-                    t_img = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
+                    o_lclValue = DsZoneForRange.Tables(0).Rows(i_lclCounter).Item("SampleRange")
                     ' Strict < is used, so a range exactly on this boundary does not count. With
                     ' UCLr 12 and LCLr 0 the boundary is 2.
-                    If ((t_img < CDbl(DecToString(d_lclUCLr - (d_lclUCLr - d_lclLCLr) * 5 / 6, i_lclPrecision))) And _
-                    (i_lclCntB <= i)) Then
+                    If ((o_lclValue < CDbl(DecToString(d_lclUCLr - (d_lclUCLr - d_lclLCLr) * 5 / 6, i_lclPrecision))) And _
+                    (i_lclStartAMinus <= i)) Then
                         i_lclZoneRangeAMinus = i_lclZoneRangeAMinus + 1
                         If i_lclZoneRangeAMinus = 4 Then
                             '--- 4 Consecutive points in zone A and minus
@@ -236,13 +231,12 @@ Partial Friend Class ClsTrendAnalysis
         Try
 
             Dim s_lclSql As String = ""
-            Dim i_lclCntC As Short = 0
-            Dim i_lclCntB As Integer = 0
-            Dim i_lclCntA As Short = 0
+            Dim i_lclStartC As Short = 0
+            Dim i_lclWindowStart As Integer = 0
+            Dim i_lclStartB As Short = 0
             Dim i_lclCounter As Integer = 0
-            Dim i_lclCounter1 As Integer = 0
-            Dim i_lclTemp As Short = 0
-            Dim t_img As Object
+            Dim i_lclStartA As Short = 0
+            Dim o_lclValue As Object
 
             Call InitializeZone()
             If b_lclSettingNotDone = True Then
@@ -255,50 +249,50 @@ Partial Friend Class ClsTrendAnalysis
             "order by sampleno"
             DsZoneForMean = DatasetReturn(s_lclSql)
 
-            ' From 8 rows with zone C on, i_lclCntC limits the loop to the last eight rows. In the
+            ' From 8 rows with zone C on, i_lclStartC limits the loop to the last eight rows. In the
             ' other branches it stays 0, and every row is scanned.
             If DsZoneForMean.Tables(0).Rows.Count >= 8 And s_lclTrendsZoneCMean = "Y" Then
                 '----For population between 8 or more
-                i_lclCntC = DsZoneForMean.Tables(0).Rows.Count - 8
-                i_lclCntB = i_lclCntC + 1
+                i_lclStartC = DsZoneForMean.Tables(0).Rows.Count - 8
+                i_lclWindowStart = i_lclStartC + 1
 
-                i_lclCntA = DsZoneForMean.Tables(0).Rows.Count - 4
-                i_lclTemp = DsZoneForMean.Tables(0).Rows.Count - 2
+                i_lclStartB = DsZoneForMean.Tables(0).Rows.Count - 4
+                i_lclStartA = DsZoneForMean.Tables(0).Rows.Count - 2
             Else
                 If DsZoneForMean.Tables(0).Rows.Count >= 5 And s_lclTrendsZoneBMean = "Y" Then
                     '-----For population between 5 to 7 
-                    i_lclCntA = DsZoneForMean.Tables(0).Rows.Count - 5
-                    i_lclCntB = i_lclCntA + 1
-                    i_lclCntA = i_lclCntB
-                    i_lclTemp = DsZoneForMean.Tables(0).Rows.Count - 2
+                    i_lclStartB = DsZoneForMean.Tables(0).Rows.Count - 5
+                    i_lclWindowStart = i_lclStartB + 1
+                    i_lclStartB = i_lclWindowStart
+                    i_lclStartA = DsZoneForMean.Tables(0).Rows.Count - 2
                 Else
                     If DsZoneForMean.Tables(0).Rows.Count >= 3 And s_lclTrendsZoneAMean = "Y" Then
                         '----For population between >=3
-                        i_lclTemp = DsZoneForMean.Tables(0).Rows.Count - 3
-                        i_lclCntB = i_lclTemp + 1
-                        i_lclTemp = i_lclCntB
+                        i_lclStartA = DsZoneForMean.Tables(0).Rows.Count - 3
+                        i_lclWindowStart = i_lclStartA + 1
+                        i_lclStartA = i_lclWindowStart
                     End If
                 End If
             End If
-            ' With 12 rows and zone C on, i_lclCntC is 4 and rows 4 to 11 are examined. An
+            ' With 12 rows and zone C on, i_lclStartC is 4 and rows 4 to 11 are examined. An
             ' exception anywhere, such as a null XBar or an index past the array bounds, ends the
             ' pass and is passed on. Counts and entries recorded up to that point are kept.
-            For i_lclCounter1 = i_lclCntC To DsZoneForMean.Tables(0).Rows.Count - 1
+            For i_lclCounter = i_lclStartC To DsZoneForMean.Tables(0).Rows.Count - 1
 
                 '---Zone c Plus 
-                If (s_lclTrendsZoneCMean = "Y") And (i_lclCntC <= i_lclCounter1) Then
-                    t_img = DsZoneForMean.Tables(0).Rows(i_lclCounter1).Item("XBar")
+                If (s_lclTrendsZoneCMean = "Y") And (i_lclStartC <= i_lclCounter) Then
+                    o_lclValue = DsZoneForMean.Tables(0).Rows(i_lclCounter).Item("XBar")
                     ' Midpoint of the limits. With UCLx 10 and LCLx 4 it is 10 - 6*3/6 = 7.
-                    If (t_img >= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 3 / 6, i_lclPrecision))) Then
+                    If (o_lclValue >= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 3 / 6, i_lclPrecision))) Then
                         i_lclZoneCPlus = i_lclZoneCPlus + 1
                         i_lclZoneCMinus = 0
                     End If
                     'Zone c 
-                    t_img = DsZoneForMean.Tables(0).Rows(i_lclCounter1).Item("XBar")
+                    o_lclValue = DsZoneForMean.Tables(0).Rows(i_lclCounter).Item("XBar")
                     ' Both tests run. A value exactly on the midpoint first adds to the plus run,
                     ' then this test clears it. It ends counted as 1 in the minus run and 0 in the
                     ' plus run.
-                    If (t_img <= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 3 / 6, i_lclPrecision))) Then
+                    If (o_lclValue <= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 3 / 6, i_lclPrecision))) Then
                         i_lclZoneCMinus = i_lclZoneCMinus + 1
                         i_lclZoneCPlus = 0
                     End If
@@ -333,13 +327,13 @@ Partial Friend Class ClsTrendAnalysis
                     End If
                 End If
                 '-----Zone b 
-                If (s_lclTrendsZoneBMean = "Y") And (i_lclCntA <= i_lclCntB) Then
+                If (s_lclTrendsZoneBMean = "Y") And (i_lclStartB <= i_lclWindowStart) Then
 
                     '---Zone b plus
-                    t_img = DsZoneForMean.Tables(0).Rows(i_lclCounter1).Item("XBar")
+                    o_lclValue = DsZoneForMean.Tables(0).Rows(i_lclCounter).Item("XBar")
                     ' One third of the span below the upper limit. With UCLx 10 and LCLx 4 this is
                     ' 8.
-                    If (t_img >= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 2 / 6, i_lclPrecision))) Then
+                    If (o_lclValue >= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 2 / 6, i_lclPrecision))) Then
                         i_lclZoneBPlus = i_lclZoneBPlus + 1
                         If i_lclZoneBPlus = 5 Then
                             '--- 5 Consecutive points in zone b and plus
@@ -378,10 +372,10 @@ Partial Friend Class ClsTrendAnalysis
                     End If
 
                     '---Zone b Minus
-                    t_img = DsZoneForMean.Tables(0).Rows(i_lclCounter1).Item("XBar")
+                    o_lclValue = DsZoneForMean.Tables(0).Rows(i_lclCounter).Item("XBar")
                     ' One third of the span above the lower limit. With UCLx 10 and LCLx 4 this is
                     ' 6. Like the plus side, the count is cleared on reaching 4.
-                    If (t_img <= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 4 / 6, i_lclPrecision))) Then
+                    If (o_lclValue <= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 4 / 6, i_lclPrecision))) Then
                         i_lclZoneBMinus = i_lclZoneBMinus + 1
                         If i_lclZoneBMinus = 5 Then
                             '--- 5 Consecutive points in zone b and minus
@@ -418,13 +412,13 @@ Partial Friend Class ClsTrendAnalysis
                 End If
 
                 '-----Zone a 
-                If (s_lclTrendsZoneAMean = "Y") And (i_lclTemp <= i_lclCntB) Then
+                If (s_lclTrendsZoneAMean = "Y") And (i_lclStartA <= i_lclWindowStart) Then
 
                     '---Zone a plus
-                    t_img = DsZoneForMean.Tables(0).Rows(i_lclCounter1).Item("XBar")
+                    o_lclValue = DsZoneForMean.Tables(0).Rows(i_lclCounter).Item("XBar")
                     ' One sixth of the span below the upper limit. With UCLx 10 and LCLx 4 this is
                     ' 9. The count is cleared on reaching 2.
-                    If (t_img >= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 1 / 6, i_lclPrecision))) Then
+                    If (o_lclValue >= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 1 / 6, i_lclPrecision))) Then
                         i_lclZoneAPlus = i_lclZoneAPlus + 1
                         If i_lclZoneAPlus = 3 Then
                             '--- 3 Consecutive points in zone a and plus
@@ -460,10 +454,10 @@ Partial Friend Class ClsTrendAnalysis
                     End If
 
                     '---Zone a minus
-                    t_img = DsZoneForMean.Tables(0).Rows(i_lclCounter1).Item("XBar")
+                    o_lclValue = DsZoneForMean.Tables(0).Rows(i_lclCounter).Item("XBar")
                     ' One sixth of the span above the lower limit. With UCLx 10 and LCLx 4 this is
                     ' 5. Unlike the range pass, <= is used here.
-                    If (t_img <= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 5 / 6, i_lclPrecision))) Then
+                    If (o_lclValue <= CDbl(DecToString(d_lclUClx - (d_lclUClx - d_lclLCLx) * 5 / 6, i_lclPrecision))) Then
                         i_lclZoneAMinus = i_lclZoneAMinus + 1
                         If i_lclZoneAMinus = 3 Then
                             '--- 3 Consecutive points in zone a and minus
@@ -499,7 +493,7 @@ Partial Friend Class ClsTrendAnalysis
                         End If
                     End If
                 End If
-            Next i_lclCounter1
+            Next i_lclCounter
 
         Catch ex As Exception
             Throw
