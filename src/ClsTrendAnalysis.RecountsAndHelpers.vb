@@ -128,7 +128,6 @@ Err_:
 		b_lclTrendAnalysisSuccess = False
 		b_lclPointsOutsideMeanRaise = False
 		
-		s_lclUpMeanRuns = ""
 		s_lclLevelOneMandatory = ""
 		s_lclLevelTwoMandatory = ""
 		s_lclManned = ""

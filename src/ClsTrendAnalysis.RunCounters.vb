@@ -22,35 +22,26 @@ Partial Friend Class ClsTrendAnalysis
             TrendUpDownMeanRuns = Nothing
             Dim lc_Query As String
             Dim lc_QueryUpdate As String
-            Dim m_blnExist As Boolean
 
-            lc_QueryUpdate = ""
-            lc_Query = ""
-            m_blnExist = False
-            Dim recaffected As Integer
+            ' ChangeDateFormat output is placed without surrounding quotes, so it must produce
+            ' a complete SQL date literal on its own. StationNo is always the local host name,
+            ' so rows are kept per station.
+            lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime =  '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            DsUpMeanRuns = DatasetReturn(lc_Query)
 
-            m_blnExist = True
-            If m_blnExist = True Then
-                ' ChangeDateFormat output is placed without surrounding quotes, so it must produce
-                ' a complete SQL date literal on its own. StationNo is always the local host name,
-                ' so rows are kept per station.
-                s_lclUpMeanRuns = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime =  '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                DsUpMeanRuns = DatasetReturn(s_lclUpMeanRuns)
-
-                ' Any matching row counts as existing. The update then changes only the two
-                ' mean-run columns and leaves every other trend column as stored.
-                If DsUpMeanRuns.Tables(0).Rows.Count > 0 Then
-                    lc_QueryUpdate = "Update TrendForXBar SET UpMeanRuns =" & Trim(i_lclTrendsRuns) & ",DownMeanRuns =" & Trim(i_lclTrendsRunsDown) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                Else
-                    ' The insert sets only the key and these two counts. The other run columns
-                    ' receive whatever the table supplies when a column is omitted. The key text
-                    ' values are trimmed here.
-                    lc_QueryUpdate = "Insert into TrendForXBar (WorkOrderNo,JobStartDate,StationNo," & "WorkOrderDate,PartNo,ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime," & "UpMeanRuns,DownMeanRuns) values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & "," & "'" & EscapeSqlText(Trim(s_lclPartNo)) & "', '" & EscapeSqlText(Trim(s_lclProcessCode)) & "'," & Trim(l_lclJobSrNo) & ",'" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "', '" & EscapeSqlText(Trim(s_lclPartParaCode)) & "','" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclTrendsRuns) & "," & i_lclTrendsRunsDown & ")"
-                End If
-                ' Runs whichever statement was built above. The select and this write are separate
-                ' calls.
-                ExecuteNonQueryForDML(lc_QueryUpdate)
+            ' Any matching row counts as existing. The update then changes only the two
+            ' mean-run columns and leaves every other trend column as stored.
+            If DsUpMeanRuns.Tables(0).Rows.Count > 0 Then
+                lc_QueryUpdate = "Update TrendForXBar SET UpMeanRuns =" & Trim(i_lclTrendsRuns) & ",DownMeanRuns =" & Trim(i_lclTrendsRunsDown) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            Else
+                ' The insert sets only the key and these two counts. The other run columns
+                ' receive whatever the table supplies when a column is omitted. The key text
+                ' values are trimmed here.
+                lc_QueryUpdate = "Insert into TrendForXBar (WorkOrderNo,JobStartDate,StationNo," & "WorkOrderDate,PartNo,ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime," & "UpMeanRuns,DownMeanRuns) values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & "," & "'" & EscapeSqlText(Trim(s_lclPartNo)) & "', '" & EscapeSqlText(Trim(s_lclProcessCode)) & "'," & Trim(l_lclJobSrNo) & ",'" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "', '" & EscapeSqlText(Trim(s_lclPartParaCode)) & "','" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclTrendsRuns) & "," & i_lclTrendsRunsDown & ")"
             End If
+            ' Runs whichever statement was built above. The select and this write are separate
+            ' calls.
+            ExecuteNonQueryForDML(lc_QueryUpdate)
         Catch ex As Exception
             Throw
         End Try
@@ -64,27 +55,19 @@ Partial Friend Class ClsTrendAnalysis
             TrendUpDownRangeRuns = Nothing
             Dim lc_Query As String
             Dim lc_QueryUpdate As String
-            Dim m_blnExist As Boolean
-            lc_Query = ""
-            lc_QueryUpdate = ""
-            m_blnExist = False
-            Dim recaffected As Integer
-            m_blnExist = True
-            If m_blnExist = True Then
-                lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                DsUpRangeRuns = DatasetReturn(lc_Query)
+            lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            DsUpRangeRuns = DatasetReturn(lc_Query)
 
-                If DsUpRangeRuns.Tables(0).Rows.Count > 0 Then
-                    lc_QueryUpdate = "Update TrendForXBar SET UpRangeRuns =" & Trim(i_lclTrendsRunsRange) & ",DownRangeRuns =" & Trim(i_lclTrendsDownRange) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                Else
-                    ' Sets only the key and the two range-run counts. The remaining trend columns
-                    ' are left to the table.
-                    lc_QueryUpdate = "Insert into TrendForXBar(WorkOrderNo,JobStartDate,StationNo," & "WorkOrderDate,PartNo,ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime," & "UpRangeRuns,DownRangeRuns) values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & ",'" & EscapeSqlText(Trim(s_lclPartNo)) & "','" & EscapeSqlText(Trim(s_lclProcessCode)) & "', '" & Trim(l_lclJobSrNo) & "','" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "','" & EscapeSqlText(Trim(s_lclPartParaCode)) & "', '" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclTrendsRunsRange) & "," & i_lclTrendsDownRange & ")"
-                End If
-
-                ExecuteNonQueryForDML(lc_QueryUpdate)
-
+            If DsUpRangeRuns.Tables(0).Rows.Count > 0 Then
+                lc_QueryUpdate = "Update TrendForXBar SET UpRangeRuns =" & Trim(i_lclTrendsRunsRange) & ",DownRangeRuns =" & Trim(i_lclTrendsDownRange) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            Else
+                ' Sets only the key and the two range-run counts. The remaining trend columns
+                ' are left to the table.
+                lc_QueryUpdate = "Insert into TrendForXBar(WorkOrderNo,JobStartDate,StationNo," & "WorkOrderDate,PartNo,ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime," & "UpRangeRuns,DownRangeRuns) values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & ",'" & EscapeSqlText(Trim(s_lclPartNo)) & "','" & EscapeSqlText(Trim(s_lclProcessCode)) & "', '" & Trim(l_lclJobSrNo) & "','" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "','" & EscapeSqlText(Trim(s_lclPartParaCode)) & "', '" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclTrendsRunsRange) & "," & i_lclTrendsDownRange & ")"
             End If
+
+            ExecuteNonQueryForDML(lc_QueryUpdate)
+
         Catch ex As Exception
             Throw
         End Try
@@ -100,26 +83,18 @@ Partial Friend Class ClsTrendAnalysis
         Try
             Dim lc_QueryUpdate As String
             Dim lc_Query As String
-            Dim m_blnExist As Boolean
-            lc_QueryUpdate = ""
-            lc_Query = ""
-            m_blnExist = False
-            Dim recaffected As Integer
-            m_blnExist = True
-            If m_blnExist = True Then
-                lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                DsGreaterLessThan = DatasetReturn(lc_Query)
+            lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            DsGreaterLessThan = DatasetReturn(lc_Query)
 
-                ' An existing row keeps its up and down run columns. Only the two mean-side counts
-                ' change.
-                If DsGreaterLessThan.Tables(0).Rows.Count > 0 Then
-                    lc_QueryUpdate = "Update TrendForXBar SET GreaterThanMeanRuns =" & Trim(i_lclGreaterThanMean) & ",LessThanMeansRuns =" & Trim(i_lclLessThanMean) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                Else
-                    lc_QueryUpdate = "Insert into TrendForXBar(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo," & "ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,GreaterThanMeanRuns,LessThanMeansRuns) " & "values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & ",'" & EscapeSqlText(Trim(s_lclPartNo)) & "','" & EscapeSqlText(Trim(s_lclProcessCode)) & "', '" & Trim(l_lclJobSrNo) & "','" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "','" & EscapeSqlText(Trim(s_lclPartParaCode)) & "', '" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclGreaterThanMean) & "," & i_lclLessThanMean & ")"
-                End If
-                ExecuteNonQueryForDML(lc_QueryUpdate)
-
+            ' An existing row keeps its up and down run columns. Only the two mean-side counts
+            ' change.
+            If DsGreaterLessThan.Tables(0).Rows.Count > 0 Then
+                lc_QueryUpdate = "Update TrendForXBar SET GreaterThanMeanRuns =" & Trim(i_lclGreaterThanMean) & ",LessThanMeansRuns =" & Trim(i_lclLessThanMean) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate =" & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate =" & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            Else
+                lc_QueryUpdate = "Insert into TrendForXBar(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo," & "ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode,JobStartTime,GreaterThanMeanRuns,LessThanMeansRuns) " & "values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & ",'" & EscapeSqlText(Trim(s_lclPartNo)) & "','" & EscapeSqlText(Trim(s_lclProcessCode)) & "', '" & Trim(l_lclJobSrNo) & "','" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "','" & EscapeSqlText(Trim(s_lclPartParaCode)) & "', '" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclGreaterThanMean) & "," & i_lclLessThanMean & ")"
             End If
+            ExecuteNonQueryForDML(lc_QueryUpdate)
+
         Catch ex As Exception
             Throw
         End Try
@@ -135,24 +110,16 @@ Partial Friend Class ClsTrendAnalysis
         Try
             Dim lc_QueryUpdate As String
             Dim lc_Query As String
-            Dim m_blnExist As Boolean
-            lc_QueryUpdate = ""
-            lc_Query = ""
-            m_blnExist = False
-            Dim recaffected As Integer
-            m_blnExist = True
-            If m_blnExist = True Then
-                lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                DsGreaterLessThanRange = DatasetReturn(lc_Query)
+            lc_Query = "Select *  from TrendForXBar where  WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            DsGreaterLessThanRange = DatasetReturn(lc_Query)
 
-                If DsGreaterLessThanRange.Tables(0).Rows.Count > 0 Then
-                    lc_QueryUpdate = "Update TrendForXBar SET GreaterThanRangeRuns =" & Trim(i_lclGreaterThanRange) & ",LessThanRangeRuns =" & Trim(i_lclLessThanRange) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
-                Else
-                    lc_QueryUpdate = "Insert into TrendForXBar (WorkOrderNo,JobStartDate,StationNo," & "WorkOrderDate,PartNo,ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode, JobStartTime," & "GreaterThanRangeRuns,LessThanRangeRuns) values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & " ,'" & EscapeSqlText(Trim(s_lclPartNo)) & "','" & EscapeSqlText(Trim(s_lclProcessCode)) & "', '" & Trim(l_lclJobSrNo) & "','" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "','" & EscapeSqlText(s_lclPartParaCode) & "', '" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclGreaterThanRange) & "," & i_lclLessThanRange & ")"
-                End If
-                ExecuteNonQueryForDML(lc_QueryUpdate)
-
+            If DsGreaterLessThanRange.Tables(0).Rows.Count > 0 Then
+                lc_QueryUpdate = "Update TrendForXBar SET GreaterThanRangeRuns =" & Trim(i_lclGreaterThanRange) & ",LessThanRangeRuns =" & Trim(i_lclLessThanRange) & " Where WorkOrderNo = '" & EscapeSqlText(s_lclWorkorderNo) & "' and  JobStartDate = " & ChangeDateFormat(d_lclJobStartDate) & " and  StationNo = '" & gblLocalHostName & "' and  WorkOrderDate = " & ChangeDateFormat(d_lclWorkOrderDate) & " and  PartNo = '" & EscapeSqlText(s_lclPartNo) & "' and ProcessCode = '" & EscapeSqlText(s_lclProcessCode) & "' and  JobSerialno = " & Trim(l_lclJobSrNo) & " and  BatchNo = '" & EscapeSqlText(s_lclBatchNo) & "' and MachineNo = '" & EscapeSqlText(s_lclMachineNo) & "' and PartParaCode = '" & EscapeSqlText(s_lclPartParaCode) & "' and  JobStartTime = '" & EscapeSqlText(s_lclJobStartTime) & "'"
+            Else
+                lc_QueryUpdate = "Insert into TrendForXBar (WorkOrderNo,JobStartDate,StationNo," & "WorkOrderDate,PartNo,ProcessCode,JobSerialno,BatchNo,MachineNo,PartParaCode, JobStartTime," & "GreaterThanRangeRuns,LessThanRangeRuns) values ('" & EscapeSqlText(Trim(s_lclWorkorderNo)) & "'," & ChangeDateFormat(d_lclJobStartDate) & ", '" & gblLocalHostName & "'," & ChangeDateFormat(d_lclWorkOrderDate) & " ,'" & EscapeSqlText(Trim(s_lclPartNo)) & "','" & EscapeSqlText(Trim(s_lclProcessCode)) & "', '" & Trim(l_lclJobSrNo) & "','" & EscapeSqlText(Trim(s_lclBatchNo)) & "','" & EscapeSqlText(Trim(s_lclMachineNo)) & "','" & EscapeSqlText(s_lclPartParaCode) & "', '" & EscapeSqlText(Trim(s_lclJobStartTime)) & "'," & Trim(i_lclGreaterThanRange) & "," & i_lclLessThanRange & ")"
             End If
+            ExecuteNonQueryForDML(lc_QueryUpdate)
+
         Catch ex As Exception
             Throw
         End Try

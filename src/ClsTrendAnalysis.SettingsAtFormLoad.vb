@@ -14,8 +14,8 @@ Partial Class ClsTrendAnalysis
             RaisingTrendSetting()
 
             If s_lclActiveForm = "" Then
-                s_lclUpMeanRuns = "Select UpMeanRuns,DownMeanRuns,UpRangeRuns,DownRangeRuns,GreaterThanMeanRuns,LessThanMeansRuns,GreaterThanRangeRuns, LessThanRangeRuns  from TrendForXBar where  WorkOrderNo = ? and   JobStartDate = ? and StationNo = ? and  WorkOrderDate = ? and PartNo = ? and ProcessCode = ? and  JobSerialno = ?  and MachineNo = ? and PartParaCode = ? and  JobStartTime = ?"
-                DsUpMeanRuns = DatasetReturn(s_lclUpMeanRuns, s_lclWorkorderNo, d_lclJobStartDate, gblLocalHostName, d_lclWorkOrderDate, s_lclPartNo, s_lclProcessCode, l_lclJobSrNo, s_lclMachineNo, s_lclPartParaCode, s_lclJobStartTime)
+                s_lclSqlstr = "Select UpMeanRuns,DownMeanRuns,UpRangeRuns,DownRangeRuns,GreaterThanMeanRuns,LessThanMeansRuns,GreaterThanRangeRuns, LessThanRangeRuns  from TrendForXBar where  WorkOrderNo = ? and   JobStartDate = ? and StationNo = ? and  WorkOrderDate = ? and PartNo = ? and ProcessCode = ? and  JobSerialno = ?  and MachineNo = ? and PartParaCode = ? and  JobStartTime = ?"
+                DsUpMeanRuns = DatasetReturn(s_lclSqlstr, s_lclWorkorderNo, d_lclJobStartDate, gblLocalHostName, d_lclWorkOrderDate, s_lclPartNo, s_lclProcessCode, l_lclJobSrNo, s_lclMachineNo, s_lclPartParaCode, s_lclJobStartTime)
 
                 If DsUpMeanRuns.Tables(0).Rows.Count > 0 Then         'if exist null then can't read
                     If DsXBarSetting.Tables(0).Rows(0)("TrendsUpMean") = "Y" Or DsXBarSetting.Tables(0).Rows(0)("TrendsUpMeanLevel2") = "Y" Then
@@ -43,7 +43,6 @@ Partial Class ClsTrendAnalysis
                     If DsXBarSetting.Tables(0).Rows(0)("LessThanMeanRange") = "Y" Or DsXBarSetting.Tables(0).Rows(0)("LessThanMeanRangeLevel2") = "Y" Then
                         i_lclLessThanRange = CShort(DsUpMeanRuns.Tables(0).Rows(0)("LessThanRangeRuns"))
                     End If
-                    s_lclSqlstr = ""
                     s_lclSqlstr = " Select xbar,SampleRange From JobSample WHERE jobserialno=" & Trim(CStr(l_lclJobSrNo)) & " and MachineNo = ? and partparacode= ? and HomogenizationInd = 'N' order by sampleno"
                     DsSamplesFormLoad = DatasetReturn(s_lclSqlstr, s_lclMachineNo, s_lclPartParaCode)
                     'To store TrendsRunsUp value 

@@ -14,7 +14,6 @@ Partial Friend Class ClsTrendAnalysis
 
     Private s_lclPartParaCode As String
     Private s_lclMachineNo As String
-    Private s_lclUpMeanRuns As String
     Private s_lclWorkorderNo As String
     Private s_lclPartNo As String
     Private s_lclProcessCode As String
