@@ -3,22 +3,18 @@ Imports Microsoft.VisualBasic.Compatibility
 Partial Class ClsTrendAnalysis
     Public Sub InsertIntoCorrectiveAction(ByRef Level As Short, ByRef Trend As Short)
         Try
-            Dim i As Short
-
             Dim lclSqlCommand As String = ""
             Dim lclcaTimeinfo As String = ""
             Dim localTrendNumbers As String = ""
-            i = 0
-            i = Trend
 
             lclcaTimeinfo = VB6.Format(TimeOfDay, "HH:MM:SS AM/PM")
-            lclcaTimeinfo = Replace(lclcaTimeinfo, ".", ":" & "")
+            lclcaTimeinfo = Replace(lclcaTimeinfo, ".", ":")
 
             Dim lclTrendStartSampleNo As Short = 0
             Dim lclTrendSampleNo As Short = 0
             Dim trendPtsCount As Short = 0
 
-            Select Case i
+            Select Case Trend
                 Case 4, 5  ' Upward Run,' Downward Run
                     lclTrendStartSampleNo = l_lclSampleNo - i_lclUpDownRunsTrendsMean
                     lclTrendStartSampleNo = lclTrendStartSampleNo + 1
@@ -33,7 +29,7 @@ Partial Class ClsTrendAnalysis
                     lclTrendStartSampleNo = lclTrendStartSampleNo + 1
             End Select
 
-            Select Case i
+            Select Case Trend
                 Case 4, 5, 6, 7, 8, 9, 10, 11
                     localTrendNumbers = lclTrendStartSampleNo
                     lclTrendSampleNo = lclTrendStartSampleNo
@@ -48,7 +44,7 @@ Partial Class ClsTrendAnalysis
             If s_lclCurrentChart <> "PCT" Then
                 If b_ReadingTaken = True Then
 
-                    If i >= 2 And i <= 3 Then
+                    If Trend >= 2 And Trend <= 3 Then
                         If s_lclLocalHostName = "" Then
                             lclSqlCommand = "Insert into CorrectiveAction" & _
                                             "(WorkOrderNo,JobStartDate,StationNo,WorkOrderDate,PartNo,ProcessCode," & _
@@ -97,7 +93,7 @@ Partial Class ClsTrendAnalysis
                         End If
                     End If
                 Else
-                    Select Case i
+                    Select Case Trend
 
                         Case 1, 2, 3, 12, 13, 14, 15, 16, 17, 18, 19, 20, 21, 22, 23, 24, 25, 26, 28
                             If s_lclLocalHostName = "" Then

@@ -29,13 +29,6 @@ Partial Friend Class ClsTrendAnalysis
                 If i_lclLessThanMean = 0 Then
                     i_lclLessThanMean = 1
                 End If
-            Else
-                If i_lclGreaterThanMean = 0 Then
-                    i_lclGreaterThanMean = 0
-                End If
-                If i_lclLessThanMean = 0 Then
-                    i_lclLessThanMean = 0
-                End If
             End If
 
             ' Level 1 flags take precedence. The run length and i_lclLevels follow whichever level

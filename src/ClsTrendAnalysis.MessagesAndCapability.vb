@@ -25,8 +25,6 @@ Partial Friend Class ClsTrendAnalysis
             Dim i_lclII As Short
             s_lclLevel = ""
 
-            i_lclII = 0
-
             ' The upper bound is inclusive, so the loop visits i_lclNoOfTrends + 1 columns; with a
             ' count of 3 it reads columns 0, 1, 2 and 3. LevelTrendId must have at least that many
             ' columns. Otherwise the out-of-range access is caught below and the remaining columns
@@ -468,7 +466,6 @@ Partial Friend Class ClsTrendAnalysis
     Private Sub NoOfTrends()
         Try
             Dim s_lclquery As String
-            s_lclquery = ""
             s_lclquery = " Select count(Trend)as TrendId from Trends "
             Using odbc_lclcmdData As OdbcDataReader = ExecuteReaderSelect(s_lclquery)
                 ' When the query returns no rows, i_lclNoOfTrends keeps its earlier value.
@@ -485,9 +482,6 @@ Partial Friend Class ClsTrendAnalysis
     ''' </summary>
     Private Sub PpKTrend()
         Try
-            Dim s_lclquery As String
-            s_lclquery = ""
-
             ' '----Condition to see if pp kis less than 1.67 then standard deviation is adjusted
             '------Raising Pp k trend
             If d_lclPpk < d_lclPpkValue Then
@@ -519,9 +513,6 @@ Partial Friend Class ClsTrendAnalysis
     ''' </summary>
     Private Sub CpkTrend()
         Try
-            Dim s_lclquery As String
-            s_lclquery = ""
-
             '------Raising Cp k trend
             If d_lclCpk < d_lclCpkValue Then
                 'registering the trends and its level in the array i_lclarrTrendsIdAndLevels

@@ -20,13 +20,6 @@ Partial Friend Class ClsTrendAnalysis
 				If i_lclLessThanRange = 0 Then
 					i_lclLessThanRange = 1
 				End If
-			Else
-				If i_lclGreaterThanRange = 0 Then
-					i_lclGreaterThanRange = 0
-				End If
-				If i_lclLessThanRange = 0 Then
-					i_lclLessThanRange = 0
-				End If
 			End If
 			' Level-1 settings take precedence. The level-2 run length is used only when both
 			' level-1 flags are off.
@@ -312,14 +305,14 @@ Partial Friend Class ClsTrendAnalysis
 	End Sub
 	Private Sub SettingOfTrendsIdAndLevelsToZero()
 		Try
-			Dim i_lclTrend As Short = 0
-			Dim i_lclLevel As Short = 0
+			Dim i_lclColumn As Short = 0
+			Dim i_lclRow As Short = 0
 
 			' Columns 0 through i_lclNoOfTrends inclusive are cleared, so the array needs at least
 			' i_lclNoOfTrends+1 columns. i_lclInd is not reset here.
-			For i_lclLevel = 0 To 1
-				For i_lclTrend = 0 To i_lclNoOfTrends
-					i_lclarrTrendsIdAndLevels(i_lclLevel, i_lclTrend) = 0
+			For i_lclRow = 0 To 1
+				For i_lclColumn = 0 To i_lclNoOfTrends
+					i_lclarrTrendsIdAndLevels(i_lclRow, i_lclColumn) = 0
 				Next 
 			Next 
 		Catch ex As Exception

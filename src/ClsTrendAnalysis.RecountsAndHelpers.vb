@@ -22,11 +22,6 @@ Partial Friend Class ClsTrendAnalysis
 		Dim rsRdr As Odbc.OdbcDataReader
 		Dim Ls_GetQuery As String
 		
-		
-		Try
-		Catch ex As Exception
-		End Try
-		Ls_GetQuery = ""
 		Ls_GetQuery = "Select * from company"
 		rsRdr = modData.ExecuteReaderSelect(Ls_GetQuery)
 		If rsRdr.HasRows = True AndAlso rsRdr.Read() Then
@@ -89,9 +84,6 @@ err_:
 		Dim Addedstring As String
 		
 		On Error GoTo Err_
-		DecValLen = 0
-		CharVal = ""
-		Addedstring = ""
 		CharVal = CStr(Decval)
 		' After this line DecValLen is the count of digits after the point, or 0 when CStr
 		' produced no point.
@@ -256,20 +248,18 @@ Err_:
 		Dim SrRangeRbarQry As String
 		Dim SamplenoStr As String
 		Dim DsRbar As DataSet
-		Dim colno, greaterthanmeanno, SrRange, CntRows As Short
+		Dim colno, greaterthanmeanno, sample, CntRows As Short
 		
-		DsRbar = New DataSet
 		colno = 0
 		greaterthanmeanno = 0
 		CntRows = 0
 		
-		SamplenoStr = ""
 		' Builds the list of the last Nos sample numbers. LastSampleNos 20 and Nos 5 give
 		' "16,17,18,19,20".
 		SamplenoStr = CStr(LastSampleNos - Nos + 1)
 		
-		For SrRange = CShort(LastSampleNos - Nos + 2) To CShort(LastSampleNos)
-			SamplenoStr = SamplenoStr & "," & CStr(SrRange)
+		For sample = CShort(LastSampleNos - Nos + 2) To CShort(LastSampleNos)
+			SamplenoStr = SamplenoStr & "," & CStr(sample)
 		Next 
 		
 		' Only samples with HomogenizationInd 'N' are read. Quotes in machine and part codes are
@@ -335,11 +325,9 @@ Err_:
 		
 		'finding out the no of point greater than the mean value.
 		
-		DsXbar = New DataSet
 		colno = 0
 		greaterthanmeanno = 0
 		CntRows = 0
-		SamplenoStr = ""
 		
 		SamplenoStr = CStr(LastSampleNos - Nos + 1)
 		
@@ -397,15 +385,11 @@ Err_:
 	''' is 0 when there are fewer than two rows or the previous point is not lower.
 	''' </summary>
 	Public Function ReverseRaisingOfTrendsUpMean(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		Dim LastVal As Double
 		Dim CurVal As Double
 		
 		ReverseRaisingOfTrendsUpMean = 1
-		
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			
@@ -443,15 +427,11 @@ Err_:
 	''' Same as the rising check but for a falling XBar run, e.g. 9, 7, 5 gives 3.
 	''' </summary>
 	Public Function ReverseRaisingOfTrendsDownMean(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		Dim LastVal As Double
 		Dim CurVal As Double
 		
 		ReverseRaisingOfTrendsDownMean = 1
-		
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			RowCount = DsSamplesFormLoad.Tables(0).Rows.Count - 1
@@ -487,15 +467,11 @@ Err_:
 	''' Rising run of SampleRange, counted the same way as ReverseRaisingOfTrendsUpMean.
 	''' </summary>
 	Public Function ReverseRaisingOfTrendsUpRange(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		Dim LastVal As Double
 		Dim CurVal As Double
 		
 		ReverseRaisingOfTrendsUpRange = 1
-		
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			RowCount = DsSamplesFormLoad.Tables(0).Rows.Count - 1
@@ -530,15 +506,11 @@ Err_:
 	''' Falling run of SampleRange, counted the same way as ReverseRaisingOfTrendsDownMean.
 	''' </summary>
 	Public Function ReverseRaisingOfTrendsDownRange(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		Dim LastVal As Double
 		Dim CurVal As Double
 		
 		ReverseRaisingOfTrendsDownRange = 1
-		
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			RowCount = DsSamplesFormLoad.Tables(0).Rows.Count - 1
@@ -575,12 +547,9 @@ Err_:
 	''' d_lclCenterMean. A point equal to the centre line ends the run.
 	''' </summary>
 	Public Function ReverseRaisingOfGreaterThMean(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		
 		ReverseRaisingOfGreaterThMean = 0
-		CountNo = 0
 		
 		' With a single row the result is 0 even if that point is above the centre line.
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
@@ -605,12 +574,9 @@ Err_:
 	''' Mirror of ReverseRaisingOfGreaterThMean for XBar strictly below the centre line.
 	''' </summary>
 	Public Function ReverseRaisingOfLessThMean(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		
 		ReverseRaisingOfLessThMean = 0
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			RowCount = DsSamplesFormLoad.Tables(0).Rows.Count - 1
@@ -634,12 +600,9 @@ Err_:
 	''' Same count as for the mean, using SampleRange against d_lclCenterRange.
 	''' </summary>
 	Public Function ReverseRaisingOfGreaterThRange(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		
 		ReverseRaisingOfGreaterThRange = 0
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			RowCount = DsSamplesFormLoad.Tables(0).Rows.Count - 1
@@ -660,12 +623,9 @@ Err_:
 	End Function
 	
 	Public Function ReverseRaisingOfLessThRange(ByRef LastSampleNos As Integer, ByRef Nos As Short) As Short
-		Dim CountNo As Short
-		
 		Dim j, RowCount As Integer
 		
 		ReverseRaisingOfLessThRange = 0
-		CountNo = 0
 		
 		If DsSamplesFormLoad.Tables(0).Rows.Count > 1 Then
 			RowCount = DsSamplesFormLoad.Tables(0).Rows.Count - 1
@@ -697,11 +657,11 @@ Err_:
 		End Set
 	End Property
 	
-	Private Sub Class_Terminate_Renamed()
+	Private Sub Class_Terminate()
 		Dispose()
 	End Sub
 	Protected Overrides Sub Finalize()
-		Class_Terminate_Renamed()
+		Class_Terminate()
 		MyBase.Finalize()
 	End Sub
 

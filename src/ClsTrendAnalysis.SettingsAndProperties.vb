@@ -37,10 +37,10 @@ Partial Class ClsTrendAnalysis
     ''' </summary>
     Public Function RaisingTrendSetting() As Boolean
         Try
-            Dim str As String = "", j As Integer = 0, b_lclNoSettingUpdate As Boolean
+            Dim str As String = ""
             ' Runs before the station number is used in the query.
             CheckingCompanySetting()
-            b_lclSettingNotDone = False : b_lclNoSettingUpdate = True
+            b_lclSettingNotDone = False
             ' Only Rows(0) is ever read, so a second row for the same station has no effect.
             str = " Select * from XBarSettings where stationno= '" & Replace(s_lclSettingStationNo, "'", "''") & "'"
             DsXBarSetting = DatasetReturn(str)

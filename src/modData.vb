@@ -32,7 +32,6 @@ Module modData
 
     Public Function ExecuteReaderSelectAggFuntion(s_Sql As String) As Integer
 
-        Dim dr As OdbcDataReader
         Dim cm As OdbcCommand
         Dim Obj As Object
         Dim iCount As Integer = 0
@@ -199,10 +198,8 @@ Module modData
           , ByRef d_Cpk As Double, ByRef d_Ppk As Double, Optional ByVal s_CpkOrPpk As String = "", Optional ByRef d_Range As Double = 0 _
           , Optional ByRef d_LCLr As Double = 0 _
           , Optional ByRef d_UCLr As Double = 0) As String
-        Dim str As String
         Dim SPCStatus, CapStatus, sql As String
         Dim CpkValue, PpkValue As Double
-        Dim StatusColor As Double = 0
         Try
 
             SPCStatus = ""
